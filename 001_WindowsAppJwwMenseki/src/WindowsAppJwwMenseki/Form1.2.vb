@@ -32,7 +32,7 @@ Partial Public Class Form1
             Dim iriCnt As Integer = 0
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 2) = "hn" Then
+                If Strings.Left(s, 2) = "hn" Then
                     j = 0
                     For Each tempStr As String In OrgnBrk(s)
                         dub(j) = Val(tempStr)
@@ -58,7 +58,7 @@ Partial Public Class Form1
             iRiCnt = 0
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 2) = "hp" Then
+                If Strings.Left(s, 2) = "hp" Then
                     iRiCnt += 1
                 End If
             Next
@@ -84,7 +84,7 @@ Partial Public Class Form1
             ' with "hp1".
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 3) = "hp1" Then
+                If Strings.Left(s, 3) = "hp1" Then
                     LineCnt = ii
                     Exit For
                 End If
@@ -206,8 +206,8 @@ Partial Public Class Form1
             ' to 15.
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 2) = "lg" Then
-                    s2 = Right(s, 1)
+                If Strings.Left(s, 2) = "lg" Then
+                    s2 = Strings.Right(s, 1)
                 End If
             Next
 
@@ -231,7 +231,7 @@ Partial Public Class Form1
             Dim s3 As String
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 2) = "hs" Then
+                If Strings.Left(s, 2) = "hs" Then
                     s3 = s
                 End If
             Next
@@ -252,15 +252,15 @@ Partial Public Class Form1
             'ファイルのと縮尺を求める
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 2) = "cn" Then
+                If Strings.Left(s, 2) = "cn" Then
                     ' The last "cn" line's final character is the text type. CInt throws if it is
                     ' not a digit.
-                    Hairetsu.iTxtType = CInt(Right(s, 1))
+                    Hairetsu.iTxtType = CInt(Strings.Right(s, 1))
                 End If
             Next
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
-                If Left(s, 3) = "hcw" Then
+                If Strings.Left(s, 3) = "hcw" Then
                     Dim stringLength As Integer
                     stringLength = s.Length
                     ' The tag must be followed by at least ten spaces. The nine fields between
@@ -281,7 +281,7 @@ Partial Public Class Form1
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
                 ' Same split as hcw, into strArrP.
-                If Left(s, 3) = "hch" Then
+                If Strings.Left(s, 3) = "hch" Then
                     Dim stringLength As Integer
                     stringLength = s.Length
                     index(0) = s.IndexOf(" ", 3) '開始位置を計算
@@ -299,7 +299,7 @@ Partial Public Class Form1
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
                 ' Same split as hcw, into strArrD.
-                If Left(s, 3) = "hcd" Then
+                If Strings.Left(s, 3) = "hcd" Then
                     Dim stringLength As Integer
                     stringLength = s.Length
                     index(0) = s.IndexOf(" ", 3) '開始位置を計算

@@ -18,6 +18,12 @@ Partial Public Class Form1
 
     Public Property Keizoku As Integer
     Public Property PolyFlg As Boolean
+    Public Property ACADflg As Boolean
+    Public Property LastFlg As Integer
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs)
         ' The prompt appears only while Label7 is shown; otherwise the dialog closes without

@@ -259,5 +259,15 @@ Module ModelWork
 
     End Function
 
+    ''' <summary>
+    ''' Splits a header line at its spaces, the tag first: "hn x1 y1 x2 y2" gives "hn", "x1", "y1",
+    ''' "x2", "y2". Runs of spaces count as one.
+    ''' </summary>
+    Public Function OrgnBrk(sLine As String) As String()
+
+        Return sLine.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+
+    End Function
+
 End Module
 End Namespace
