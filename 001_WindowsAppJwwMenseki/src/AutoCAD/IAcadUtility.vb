@@ -5,7 +5,7 @@ Namespace AutoCAD
 ''' The Guid and DispId must match AutoCAD's type library. GetPoint returns its point boxed as an
 ''' Object.
 ''' </summary>
-<ComImport(), Guid("F693DA67-0534-44D8-BDA3-E20C5FA32BA0"), TypeIdentifier()> _
+<ComImport(), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), Guid("F693DA67-0534-44D8-BDA3-E20C5FA32BA0"), TypeIdentifier()> _
 Public Interface IAcadUtility
 
     <DispId(1610743824)> _

@@ -6,8 +6,8 @@ Partial Public Class Form1
     Inherits Form
 
     Dim iLinePre() As Hairetsu.Line
-    Dim frstPnt() As Double
-    Dim dub() As Double
+    Dim frstPnt(1) As Double
+    Dim dub(4) As Double
     Dim AddOfset As Integer
     ''' <summary>
     ''' Builds Hairetsu.iLine from the clicked outline, then sets area, the first three side
@@ -38,15 +38,16 @@ Partial Public Class Form1
                         dub(j) = Val(tempStr)
                         j += 1
                     Next
+                    ' TextOut writes the table's start into indexes 1 to 3 on every run.
+                    Hairetsu.sArrayD3 = System.IO.File.ReadAllLines(Hairetsu.sFilePathD3, System.Text.Encoding.Default)
+                    ' Makes indexes 1 to 3 exist even when the D3 file is shorter.
+                    ReDim Preserve Hairetsu.sArrayD3(3)
                     If Hairetsu.iReadNum = -1 Then
                         Hairetsu.returnPnt(0) = 0
                         Hairetsu.returnPnt(1) = 0
                         frstPnt(0) = dub(1)
                         frstPnt(1) = dub(2)
                     Else
-                        Hairetsu.sArrayD3 = System.IO.File.ReadAllLines(Hairetsu.sFilePathD3, System.Text.Encoding.Default)
-                        ' Makes indexes 1 to 3 exist even when the D3 file is shorter.
-                        ReDim Preserve Hairetsu.sArrayD3(3)
                         AddOfset = CInt(Val(Hairetsu.sArrayD3(3)))
                         Hairetsu.returnPnt(0) = dub(1) - Val(Hairetsu.sArrayD3(1))
                         Hairetsu.returnPnt(1) = dub(2) - Val(Hairetsu.sArrayD3(2)) - AddOfset

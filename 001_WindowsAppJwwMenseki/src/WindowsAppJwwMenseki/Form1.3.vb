@@ -93,6 +93,8 @@ Partial Public Class Form1
 
             ' The text type for this output is set by rewriting that single entry in place.
             Hairetsu.sArrayJ(j) = "cn" & Hairetsu.iCngTxtType
+            ' The free last slot that every entry below writes into first.
+            ReDim Preserve Hairetsu.sArrayJ(i + 1)
             ' With fewer than three lines, dPlace keeps its zero values, so the name, number and
             ' area labels are placed at the origin.
             If UBound(Hairetsu.iLine) >= 2 Then

@@ -25,7 +25,100 @@ Partial Public Class Form1
         InitializeComponent()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs)
+    ''' <summary>
+    ''' The trial check comes first: a first start records today, and a start more than 30 days
+    ''' after the recorded date ends the program. Then the saved settings (DATA.ini) and the
+    ''' running totals (DATA2.ini) are read into the dialog.
+    ''' </summary>
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        If Not (File.Exists(sFilePathL) And File.Exists(sFilePathF) And File.Exists(sFilePathI)) Then
+            InitializeDate()
+        End If
+        Dim sDate() As String = IntputDate()
+        If Not (sDate(0) = "1" And sDate(1) = "1" And sDate(2) = "1") Then
+            If Val(sDate(0)) = 0 Then
+                OutputDate()    '試用開始日の記録
+            ElseIf Date.Today > New Date(Val(sDate(0)), Val(sDate(1)), Val(sDate(2))).AddDays(30) Then
+                MessageBox.Show("試用期間が終了しました。", "注意", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Me.Close()
+                Exit Sub
+            End If
+        End If
+
+        sArrayD = File.ReadAllLines(sFilePathD, System.Text.Encoding.Default)
+        RuikeiRead()
+        SettingRead()
+        ' While totals run, Label7 stands in CheckBox6's place and numbering goes on from DATA2.ini.
+        Label7.Visible = iReadNum > -1
+        CheckBox6.Visible = Not Label7.Visible
+        CheckBox6.Checked = Label7.Visible
+        TextBox4.Enabled = Not Label7.Visible
+    End Sub
+
+    ''' <summary>
+    ''' 決定: takes the options into Hairetsu, saves them to DATA.ini at the indexes Load reads,
+    ''' runs MensekiMain and closes, so that JW_CAD draws jwc_temp.txt.
+    ''' </summary>
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        iDecimal = Val(TextBox1.Text)
+        If iDecimal > 6 Then
+            MessageBox.Show("小数点以下の桁数を6とします。", "注意")
+            iDecimal = 6
+        ElseIf iDecimal < 0 Or TextBox1.Text = "" Then
+            MessageBox.Show("小数点以下の桁数を0とします。", "注意")
+            iDecimal = 0
+        End If
+        iCngTxtType = Val(TextBox2.Text)
+        If iCngTxtType > 10 Then
+            MessageBox.Show("文字種を10とします。", "注意")
+            iCngTxtType = 10
+        ElseIf iCngTxtType < 1 Then
+            MessageBox.Show("文字種を1とします。", "注意")
+            iCngTxtType = 1
+        End If
+        If CheckBox5.Checked = True And TextBox3.Text = "" Then
+            MessageBox.Show("名称欄が未記入です。", "注意")
+            ActiveControl = TextBox3
+            Exit Sub
+        End If
+
+        bSunpou = CheckBox1.Checked
+        bTasuki = CheckBox2.Checked
+        bGaikei = CheckBox3.Checked
+        bJhousu = CheckBox4.Checked
+        bSitsu = CheckBox5.Checked
+        sSitsuName = TextBox3.Text
+        bKyuHyou = CheckBox7.Checked
+        bMinus = CheckBox8.Checked
+        ' A polygon series always runs on totals; there CheckBox6 reads Excel出力.
+        If PolyFlg = True Then
+            bRuikei = True
+            bPolyExcel = CheckBox6.Checked
+        Else
+            bRuikei = CheckBox6.Checked
+        End If
+        If CheckBox9.Checked = True Then
+            Dim MyForm9 As New Form9
+            MyForm9.ShowDialog()
+        End If
+
+        ReDim Preserve sArrayD(13)
+        sArrayD(0) = "Sunpou:" & LCase(bSunpou)
+        sArrayD(1) = "Tasuki:" & LCase(bTasuki)
+        sArrayD(2) = "Gaikei:" & LCase(bGaikei)
+        sArrayD(3) = "Jhousu:" & LCase(bJhousu)
+        sArrayD(4) = "Sitsumei:" & LCase(bSitsu)
+        sArrayD(6) = iDecimal
+        sArrayD(7) = iCngTxtType
+        sArrayD(8) = "KyuHyou:" & LCase(bKyuHyou)
+        sArrayD(10) = TextBox4.Text
+        File.WriteAllLines(sFilePathD, sArrayD, System.Text.Encoding.Default)
+
+        MensekiMain()
+        Me.Close()
+    End Sub
+
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         ' The prompt appears only while Label7 is shown; otherwise the dialog closes without
         ' touching the saved files.
         If Label7.Visible = True Then
@@ -50,7 +143,7 @@ Partial Public Class Form1
         Me.Close()
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs)
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Button1.Enabled = True
         Label7.Visible = False
         CheckBox6.Visible = True
@@ -63,7 +156,13 @@ Partial Public Class Form1
         sArrayD3(3) = ""
         System.IO.File.WriteAllLines(sFilePathD3, sArrayD3, System.Text.Encoding.Default)
         iReadNum = -1
+        SettingRead()
+    End Sub
 
+    ''' <summary>
+    ''' Puts the settings held in sArrayD (DATA.ini) into the controls; Load and Button3_Click share it.
+    ''' </summary>
+    Private Sub SettingRead()
         ' Missing settings become Nothing, which VB's "=" treats as equal to "", so they fall into
         ' the else branches.
         ReDim Preserve sArrayD(13)

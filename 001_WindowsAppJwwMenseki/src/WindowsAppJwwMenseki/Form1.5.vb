@@ -122,7 +122,7 @@ Partial Public Class Form1
 
                         Dim My_Form8 As Form8 = New Form8
                         My_Form8.Show()
-                        Hairetsu.returnPnt = .ActiveDocument.Utility.GetPoint(, "配置点を指定: ")
+                        Hairetsu.returnPnt = .ActiveDocument.Utility.GetPoint(Type.Missing, "配置点を指定: ")
                         My_Form8.Close()
 
                         '他メーカーの場合
@@ -133,7 +133,7 @@ Partial Public Class Form1
                         If Hairetsu.returnPnt(0) = 0 Then
                             Dim My_Form8 As Form8 = New Form8
                             My_Form8.Show()
-                            Hairetsu.returnPnt = .ActiveDocument.Utility.GetPoint(, "配置点を指定: ")
+                            Hairetsu.returnPnt = .ActiveDocument.Utility.GetPoint(Type.Missing, "配置点を指定: ")
                             My_Form8.Close()
                         End If
                     End If

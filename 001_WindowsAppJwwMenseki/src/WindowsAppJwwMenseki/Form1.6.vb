@@ -219,7 +219,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Unchecking the name option clears the name text, so no stale name is kept.
     ''' </summary>
-    Private Sub CheckBox5_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBox5_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox5.CheckedChanged
         If CheckBox5.Checked = False Then
             TextBox3.Text = ""
         End If

@@ -4,10 +4,10 @@ Namespace WindowsAppJwwMenseki
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim MyForm2 As Form2
-    Dim MyForm3 As Form3
-    Dim MyForm4 As Form4
-    Dim MyForm5 As Form5
+    Dim MyForm2 As New Form2
+    Dim MyForm3 As New Form3
+    Dim MyForm4 As New Form4
+    Dim MyForm5 As New Form5
 
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
@@ -20,17 +20,7 @@ Partial Public Class Form1
         If PolyFlg = True Then
             ' The file is read only on polygon runs. Otherwise sArrayD2 and iReadNum keep the
             ' values they already hold.
-            sArrayD2 = System.IO.File.ReadAllLines(sFilePathD2, System.Text.Encoding.Default)  'ファイルの読込
-
-            Dim iU As Integer = UBound(sArrayD2)
-            ' A file with fewer than three lines counts as no data, so numbering restarts from
-            ' TextBox4. This includes the empty file written when totals are cleared, where UBound
-            ' is -1.
-            If iU < 2 Then
-                iReadNum = -1
-            Else
-                iReadNum = UBound(sArrayD2)
-            End If
+            RuikeiRead()
 
             If iReadNum > -1 Then sSitsuName = "" '室名があればクリア
 
@@ -497,6 +487,23 @@ Partial Public Class Form1
 
                 End If
             End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Reads DATA2.ini into sArrayD2 and sets iReadNum to its last index, or -1 for no totals.
+    ''' </summary>
+    Sub RuikeiRead()
+        sArrayD2 = System.IO.File.ReadAllLines(sFilePathD2, System.Text.Encoding.Default)  'ファイルの読込
+
+        Dim iU As Integer = UBound(sArrayD2)
+        ' A file with fewer than three lines counts as no data, so numbering restarts from
+        ' TextBox4. This includes the empty file written when totals are cleared, where UBound
+        ' is -1.
+        If iU < 2 Then
+            iReadNum = -1
+        Else
+            iReadNum = UBound(sArrayD2)
         End If
     End Sub
 
