@@ -39,6 +39,8 @@ Partial Public Class Form1
         End If
 
         TextIn()    '面積入力値チェック
+        ' TextIn closes the form when fewer than three points were clicked: nothing more is written.
+        If IsDisposed Then Exit Sub
         TableMake(0, ACADflg)
 
         If ACADflg = 0 Then
