@@ -56,6 +56,19 @@ Module Jw
         Ctl(Of Button)(f, "Button1").PerformClick()
     End Sub
 
+    ''' <summary>Answers the next Form2 with the button named (Button1 継続, Button3 打ち切り) from a timer on the form's own thread.</summary>
+    Sub Answer(button As String)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               Dim f As Form = Application.OpenForms.OfType(Of WindowsAppJwwMenseki.Form2)().FirstOrDefault(Function(x) x.Visible)
+                               If f IsNot Nothing Then
+                                   t.Stop()
+                                   Ctl(Of Button)(f, button).PerformClick()
+                               End If
+                           End Sub
+        t.Start()
+    End Sub
+
     ''' <summary>The exchange file as the program left it.</summary>
     Function Result() As String()
         Return File.ReadAllLines(Path.Combine(Folder, "jwc_temp.txt"))

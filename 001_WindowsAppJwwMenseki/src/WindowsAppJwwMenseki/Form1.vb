@@ -266,6 +266,7 @@ Partial Public Class Form1
 
                         Else
                             Form4.ShowDialog()
+                            Form4.GetFlg(MyFlg3)
                             If MyFlg3 = 1 Then
                                 Dim MyClass1 As New ExcelWork
 
@@ -430,6 +431,7 @@ Partial Public Class Form1
                                 End If
                             Else
                                 Form4.ShowDialog()
+                                Form4.GetFlg(MyFlg3)
                                 If MyFlg3 = 1 Then
                                     Dim MyClass1 As New ExcelWork
 
