@@ -45,6 +45,11 @@ Partial Public Class Form1
             End If
         End If
 
+        ' 引数 acad: AutoCAD の外形から求積する、poly: AutoCAD で複数の外形を続けて求積する
+        Dim sArgs() As String = Environment.GetCommandLineArgs()
+        PolyFlg = sArgs.Contains("poly")
+        ACADflg = PolyFlg Or sArgs.Contains("acad")
+
         sArrayD = File.ReadAllLines(sFilePathD, System.Text.Encoding.Default)
         RuikeiRead()
         SettingRead()
@@ -114,9 +119,69 @@ Partial Public Class Form1
         sArrayD(10) = TextBox4.Text
         File.WriteAllLines(sFilePathD, sArrayD, System.Text.Encoding.Default)
 
-        MensekiMain()
+        If ACADflg = True Then
+            AcadMain()
+        Else
+            MensekiMain()
+        End If
         Me.Close()
     End Sub
+
+    ''' <summary>
+    ''' AutoCAD mode: each outline is picked in the running AutoCAD and MensekiMain runs on it, again
+    ''' while Keizoku is 1. With PolyFlg every outline is picked first, then they run in order with
+    ''' LastFlg 1 on the last. The text height is AutoCAD's current TEXTSIZE.
+    ''' </summary>
+    Private Sub AcadMain()
+        Dim AcadApp As AutoCAD.AcadApplication = GetObject(, "AutoCAD.Application")
+        sTextH = AcadApp.ActiveDocument.GetVariable("TEXTSIZE")
+        If PolyFlg = True Then
+            Dim Outlines As New List(Of Hairetsu.Line())
+            Dim Outline() As Hairetsu.Line = AcadOutline(AcadApp)
+            Do Until Outline Is Nothing
+                Outlines.Add(Outline)
+                Outline = AcadOutline(AcadApp)
+            Loop
+            For i As Integer = 0 To Outlines.Count - 1
+                iLinePre = Outlines(i)
+                If i = Outlines.Count - 1 Then LastFlg = 1
+                MensekiMain()
+            Next
+        Else
+            Do
+                Keizoku = 0
+                iLinePre = AcadOutline(AcadApp)
+                If iLinePre Is Nothing Then Exit Do
+                RuikeiRead()    '前の外形までの累計
+                MensekiMain()
+            Loop While Keizoku = 1
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The points picked in AutoCAD until Enter, as the segments of the closed outline the way TextIn
+    ''' builds them from hp points (the last point joins the first). Nothing when no point is picked.
+    ''' </summary>
+    Private Function AcadOutline(AcadApp As AutoCAD.AcadApplication) As Hairetsu.Line()
+        Dim Pnts As New List(Of Double())
+        Do
+            Try
+                Pnts.Add(AcadApp.ActiveDocument.Utility.GetPoint(Type.Missing, "求積範囲の点を指定 (Enter で終了): "))
+            Catch ex As Exception
+                Exit Do     'Enter で入力終了
+            End Try
+        Loop
+        If Pnts.Count = 0 Then Return Nothing
+
+        Dim Lines(Pnts.Count - 1) As Hairetsu.Line
+        For i As Integer = 0 To Pnts.Count - 1
+            Lines(i).stPoint.ptX = Pnts(i)(0)
+            Lines(i).stPoint.ptY = Pnts(i)(1)
+            Lines(i).enPoint.ptX = Pnts((i + 1) Mod Pnts.Count)(0)
+            Lines(i).enPoint.ptY = Pnts((i + 1) Mod Pnts.Count)(1)
+        Next
+        Return Lines
+    End Function
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         ' The prompt appears only while Label7 is shown; otherwise the dialog closes without
