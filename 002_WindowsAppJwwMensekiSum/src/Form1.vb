@@ -131,7 +131,8 @@ Public Class Form1
 
     ''' <summary>
     ''' Saves the settings, runs TextIn, TableMake and TextOut, and closes. Nothing is written and
-    ''' the dialog stays open only when the title box is checked but the name is empty.
+    ''' the dialog stays open only when the title box is checked but the name is empty. The
+    ''' drawing's text file is left as it is when TextIn found no area table.
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' iRound 1 leaves rounding to the Format pattern, 2 uses Ceiling, and 3 uses Floor. The
@@ -204,8 +205,10 @@ Public Class Form1
             ' Order matters. TextIn sets iTblNum, stShukei, iScale and the text sizes that
             ' TableMake and TextOut read, and TextOut then rewrites the drawing's text file.
             TextIn()
-            ModelWork.TableMake(Hairetsu.iTblNum, ACADflg)
-            TextOut()
+            If Hairetsu.iTblNum > 0 Then
+                ModelWork.TableMake(Hairetsu.iTblNum, ACADflg)
+                TextOut()
+            End If
             Close()
         End If
     End Sub
@@ -429,8 +432,8 @@ Public Class Form1
         ReDim Hairetsu.stShukei(1000)
         iContentCount = 0
         Hairetsu.iTblNum = 0
-        ' With no "ch" lines, iTblNum stays 0 and stShukei is empty on return. Button1_Click still
-        ' goes on to TableMake and TextOut.
+        ' With no "ch" lines, iTblNum stays 0 and stShukei is empty on return, and Button1_Click
+        ' writes nothing.
         If iCntr = -1 Then
             MessageBox.Show("有効な文字データがありません。", "注意", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
@@ -496,13 +499,12 @@ Public Class Form1
                                             sCeiEB(t) = s1
                                             t = t + 1
                                         Next
-                                        ' The area is any other text on exactly the same y string
-                                        ' as the chosen "合計", to its right and within
+                                        ' The area is any other numeric text on exactly the same y
+                                        ' string as the chosen "合計", to its right and within
                                         ' 100·RatW/iScale; the last such text in file order wins.
-                                        ' TextOut calls Double.Parse on it, so a non-numeric match
-                                        ' throws there.
+                                        ' A unit or other non-numeric text there is passed over.
                                         If sCeieG(1) = sCeiEB(1) And Math.Abs(sCeieG(0) - sCeiEB(0)) < 100 * RatW / Hairetsu.iScale And
-                                           sCeiEB(0) - sCeieG(0) > 0 Then
+                                           sCeiEB(0) - sCeieG(0) > 0 And IsNumeric(sCeiEB(4)) Then
                                             Hairetsu.stShukei(iContentCount).Menseki = sCeiEB(4)
                                             Hairetsu.stShukei(iContentCount).pstnX = sCeiEB(0)
                                             Hairetsu.stShukei(iContentCount).pstnY = sCeiEB(1)
@@ -557,10 +559,10 @@ Public Class Form1
                                             ' with 1 to 9 are numeric, so a whole number 1 to 9
                                             ' such as "3" or "3.0" is skipped, while "0" or "10"
                                             ' is kept. A non-numeric text that passes the position
-                                            ' tests throws InvalidCastException here.
+                                            ' tests, such as a unit, is passed over.
                                             If (sCeieG(1) = sCeiEB(1) And sCeiEB(0) - sTrg(0) > 0) AndAlso
                                                (Math.Abs(sTrg(0) - sCeiEB(0)) < 80 * RatW / Hairetsu.iScale And
-                                               sCeiEB(0) - sCeieG(0) > 0) AndAlso
+                                               sCeiEB(0) - sCeieG(0) > 0) AndAlso IsNumeric(sCeiEB(4)) AndAlso
                                                (sCeiEB(4) <> 1 And sCeiEB(4) <> 2 And
                                                sCeiEB(4) <> 3 And sCeiEB(4) <> 4 And
                                                sCeiEB(4) <> 5 And sCeiEB(4) <> 6 And
@@ -899,9 +901,10 @@ Public Class Form1
                 ' it.
                 sStrOtpt = Hairetsu.stShukei(j).Menseki
                 iFgl = sStrOtpt.IndexOf(".")
-                ' Without a point, iFgl is -1 and iKon is the whole length. So "1234" has iKon 4,
-                ' and the test below holds for 0 to 3 decimals.
+                ' Without a point, iFgl is -1 and iKon is 0: no digits were dropped, so nothing is
+                ' struck out or corrected.
                 iKon = sStrOtpt.Length - (sStrOtpt.IndexOf(".") + 1)
+                If iFgl = -1 Then iKon = 0
                 siBoxTxtWidth = 0
                 ' Only runs when the source has more decimals than are shown. Two horizontal lines
                 ' are drawn across the dropped digits. Example: "12.345" at one decimal has iFgl 2

@@ -62,6 +62,32 @@ Public Class SumTests
         Assert.Contains("6.2", t)
     End Sub
 
+    ''' <summary>A whole-number area has no dropped digits, so nothing is struck out or corrected.</summary>
+    <Fact>
+    Sub WholeNumberAreasGetNoMarks()
+        Start("24", "6")
+        Assert.Equal({"A", "24", "B", "6", "合計(㎡)", "30"}, Sum("RadioButton1", "0"))
+        Assert.Equal(7, File.ReadAllLines(Path.Combine(Folder, "jwc_temp.txt")).Count(Function(s) Char.IsDigit(s(0))))
+    End Sub
+
+    ''' <summary>
+    ''' A unit text right of an area is not taken for it: on a table's 合計 row, and in a table
+    ''' without 合計 (as 001 draws one area without totals), where the area follows the "＝" text.
+    ''' </summary>
+    <Fact>
+    Sub UnitTextsBesideTheAreasArePassedOver()
+        Start("24.00", "6.00")
+        Dim jwc As String = Path.Combine(Folder, "jwc_temp.txt")
+        File.AppendAllLines(jwc, {"ch 6200 -1040.00003099442 1 0 ""㎡"})
+        Assert.Equal({"A", "24.00", "B", "6.00", "合計(㎡)", "30.00"}, Sum("RadioButton1", "2"))
+        Start("24.00", "6.00")
+        File.WriteAllLines(jwc, File.ReadAllLines(jwc).TakeWhile(Function(s) Not s.StartsWith("ch")).Concat({
+            "ch 1066.66669845581 -240.000007152557 1 0 ""計算式(m)", "ch 5000.00014901161 -240.000007152557 1 0 ""面積(㎡)",
+            "ch 1066.66669845581 -506.66668176651 1 0 ""6.00 × 4.00 ＝", "ch 5400.00014901161 -506.66668176651 1 0 ""24.00",
+            "ch 6000 -506.66668176651 1 0 ""㎡"}))
+        Assert.Equal({"", "24.00", "合計(㎡)", "24.00"}, Sum("RadioButton1", "2"))
+    End Sub
+
     ''' <summary>The rounding mode (DATA3.ini) and decimals (DATA.ini) are kept for the next start.</summary>
     <Fact>
     Sub SettingsAreKeptForTheNextStart()
