@@ -12,14 +12,20 @@ Public Class AreaTests
     End Sub
 
     ''' <summary>
-    ''' A triangle is computed from its rounded lengths; another quadrilateral is split into two
-    ''' numbered triangles on its diagonal with a 合計 row. (Five or more sides show a message
-    ''' first: checked by running the program.)
+    ''' A triangle is computed from its rounded base and height, with or without 寸法記入; another
+    ''' quadrilateral is split into two numbered triangles on its diagonal with a 合計 row. (Five
+    ''' or more sides show a message first: checked by running the program.)
     ''' </summary>
     <Fact>
     Sub TriangleAndOtherQuadrilateral()
         Start("0 0", "6000 0", "0 3000")
         Decide(Open())
+        Assert.Contains("6.71 × 2.68 / 2 ＝", Texts())
+        Assert.Contains("8.99㎡", Texts())
+        Start("0 0", "6000 0", "0 3000")
+        Dim f As Form = Open()
+        Ctl(Of CheckBox)(f, "CheckBox1").Checked = False
+        Decide(f)
         Assert.Contains("6.71 × 2.68 / 2 ＝", Texts())
         Assert.Contains("8.99㎡", Texts())
         Start("0 0", "6000 0", "5000 3000", "1000 3000")

@@ -45,8 +45,15 @@ Partial Public Class ExcelWork
         Dim az As String = "abcdefghijklmnopqrstuvwxyz"
         'EXCELシート１行目
         Dim TopCellNameExcel As String = TopCellName
-        ' An empty start cell leaves the method before anything is written to the workbook.
+        ' An empty start cell leaves the method before anything is written to the workbook, which
+        ' is closed unsaved and Excel quit, as at the end.
         If TopCellNameExcel = "" Then
+            Marshal.ReleaseComObject(xlsSheets)
+            xlsBook.Close(False)
+            Marshal.ReleaseComObject(xlsBook)
+            Marshal.ReleaseComObject(xlsBooks)
+            xlsApp.Quit()
+            Marshal.ReleaseComObject(xlsApp)
             Exit Sub
         End If
         ' The start cell name must be one or two column letters followed by the row number. A
@@ -1752,7 +1759,9 @@ Partial Public Class ExcelWork
                         If sArrayR(1 + i * 6) <> "" Then
                             .Cells(2 + i + g + idX, 2 + idA).value = sArrayR(1 + i * 6) / 1000  'A5
                         End If
-                        .Cells(2 + i + g + idX, 3 + idA).value = sArrayR(2 + i * 6) / 1000  'A5
+                        If sArrayR(2 + i * 6) <> "" Then
+                            .Cells(2 + i + g + idX, 3 + idA).value = sArrayR(2 + i * 6) / 1000  'A5
+                        End If
                         If bquery = "-1" Then '書式
                             .Cells(2 + i + g + idX, 4 + idA).value = left1 + " × " + right1 + " / 2 × -1 ＝" 'A5
                             ' A subtracted triangle gets a negative area and "× -1" in the formula

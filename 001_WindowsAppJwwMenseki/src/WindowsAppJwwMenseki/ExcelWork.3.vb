@@ -1140,13 +1140,12 @@ Partial Public Class ExcelWork
         On Error GoTo L0
 
 
-        ' On OK the workbook is saved to the chosen path.
+        ' On OK the workbook is saved to the chosen path. A cancelled dialog is shown once more,
+        ' and the message tells that nothing was saved only when that one is cancelled too.
         If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             xlWorkBook.SaveAs(Form1.SaveFileDialog1.FileName)
-        ElseIf Form1.SaveFileDialog1.ShowDialog() = DialogResult.No Then
-            If Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
-                xlWorkBook.SaveAs(Form1.SaveFileDialog1.FileName)
-            End If
+        ElseIf Form1.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
+            xlWorkBook.SaveAs(Form1.SaveFileDialog1.FileName)
 
         Else
             MessageBox.Show("データは保存されませんでした。", "注意")

@@ -284,54 +284,56 @@ Partial Public Class Form1
 
 
             If ShpNum = 0 Then
-                If bSunpou = True Then
-                    ' p1 is the start of the first line, p2 its end, and p3 the end of the second
-                    ' line.
-                    ptX1 = Hairetsu.iLine(0).stPoint.ptX
-                    ptY1 = Hairetsu.iLine(0).stPoint.ptY
-                    ptX2 = Hairetsu.iLine(0).enPoint.ptX
-                    ptY2 = Hairetsu.iLine(0).enPoint.ptY
-                    ptX3 = Hairetsu.iLine(1).enPoint.ptX
-                    ptY3 = Hairetsu.iLine(1).enPoint.ptY
-                    '点から線に下ろした垂線の足の座標を求める
-                    ptX4 = MyCal.NormalPntToSegLineC(ptX1, ptY1, ptX2, ptY2, ptX3, ptY3).ptX
-                    ptY4 = MyCal.NormalPntToSegLineC(ptX1, ptY1, ptX2, ptY2, ptX3, ptY3).ptY
-                    ''交点が線分上に存在するか否か
-                    If MyCal.JdgLineSegPoint(ptX4, ptY4, ptX2, ptY2, ptX3, ptY3) = True Then
-                        ptXq = ptX1
-                        ptYq = ptY1
-                        ptXr = ptX4
-                        ptYr = ptY4
-                        ' dLen1 is the base and dLen2 the height, both unrounded and in the units
-                        ' of the point coordinates. The formula later divides them by 1000.
-                        dLen1 = Math.Sqrt((ptX3 - ptX2) ^ 2 + (ptY3 - ptY2) ^ 2)
+                ' Base and height are computed even when dimensions are off, because the formula
+                ' and the area need them. Only the writing depends on bSunpou.
+                ' p1 is the start of the first line, p2 its end, and p3 the end of the second
+                ' line.
+                ptX1 = Hairetsu.iLine(0).stPoint.ptX
+                ptY1 = Hairetsu.iLine(0).stPoint.ptY
+                ptX2 = Hairetsu.iLine(0).enPoint.ptX
+                ptY2 = Hairetsu.iLine(0).enPoint.ptY
+                ptX3 = Hairetsu.iLine(1).enPoint.ptX
+                ptY3 = Hairetsu.iLine(1).enPoint.ptY
+                '点から線に下ろした垂線の足の座標を求める
+                ptX4 = MyCal.NormalPntToSegLineC(ptX1, ptY1, ptX2, ptY2, ptX3, ptY3).ptX
+                ptY4 = MyCal.NormalPntToSegLineC(ptX1, ptY1, ptX2, ptY2, ptX3, ptY3).ptY
+                ''交点が線分上に存在するか否か
+                If MyCal.JdgLineSegPoint(ptX4, ptY4, ptX2, ptY2, ptX3, ptY3) = True Then
+                    ptXq = ptX1
+                    ptYq = ptY1
+                    ptXr = ptX4
+                    ptYr = ptY4
+                    ' dLen1 is the base and dLen2 the height, both unrounded and in the units
+                    ' of the point coordinates. The formula later divides them by 1000.
+                    dLen1 = Math.Sqrt((ptX3 - ptX2) ^ 2 + (ptY3 - ptY2) ^ 2)
+                    dLen2 = Math.Sqrt((ptXr - ptXq) ^ 2 + (ptYr - ptYq) ^ 2)
+                Else
+                    ptXp = MyCal.NormalPntToSegLineC(ptX2, ptY2, ptX3, ptY3, ptX1, ptY1).ptX
+                    ptYp = MyCal.NormalPntToSegLineC(ptX2, ptY2, ptX3, ptY3, ptX1, ptY1).ptY
+                    If MyCal.JdgLineSegPoint(ptXp, ptYp, ptX3, ptY3, ptX1, ptY1) = True Then
+                        ptXq = ptX2
+                        ptYq = ptY2
+                        ptXr = ptXp
+                        ptYr = ptYp
+                        dLen1 = Math.Sqrt((ptX3 - ptX1) ^ 2 + (ptY3 - ptY1) ^ 2)
                         dLen2 = Math.Sqrt((ptXr - ptXq) ^ 2 + (ptYr - ptYq) ^ 2)
                     Else
-                        ptXp = MyCal.NormalPntToSegLineC(ptX2, ptY2, ptX3, ptY3, ptX1, ptY1).ptX
-                        ptYp = MyCal.NormalPntToSegLineC(ptX2, ptY2, ptX3, ptY3, ptX1, ptY1).ptY
-                        If MyCal.JdgLineSegPoint(ptXp, ptYp, ptX3, ptY3, ptX1, ptY1) = True Then
-                            ptXq = ptX2
-                            ptYq = ptY2
-                            ptXr = ptXp
-                            ptYr = ptYp
-                            dLen1 = Math.Sqrt((ptX3 - ptX1) ^ 2 + (ptY3 - ptY1) ^ 2)
-                            dLen2 = Math.Sqrt((ptXr - ptXq) ^ 2 + (ptYr - ptYq) ^ 2)
-                        Else
-                            ' No test is needed here. Only the two sides next to an angle over 90°
-                            ' can miss their foot, and a triangle has at most one such angle. If
-                            ' both earlier tests failed, that angle is at p3, and side p1-p2 does
-                            ' not touch it.
-                            ptXs = MyCal.NormalPntToSegLineC(ptX3, ptY3, ptX1, ptY1, ptX2, ptY2).ptX
-                            ptYs = MyCal.NormalPntToSegLineC(ptX3, ptY3, ptX1, ptY1, ptX2, ptY2).ptY
-                            ptXq = ptX3
-                            ptYq = ptY3
-                            ptXr = ptXs
-                            ptYr = ptYs
-                            dLen1 = Math.Sqrt((ptX2 - ptX1) ^ 2 + (ptY2 - ptY1) ^ 2)
-                            dLen2 = Math.Sqrt((ptXr - ptXq) ^ 2 + (ptYr - ptYq) ^ 2)
-                        End If
-
+                        ' No test is needed here. Only the two sides next to an angle over 90°
+                        ' can miss their foot, and a triangle has at most one such angle. If
+                        ' both earlier tests failed, that angle is at p3, and side p1-p2 does
+                        ' not touch it.
+                        ptXs = MyCal.NormalPntToSegLineC(ptX3, ptY3, ptX1, ptY1, ptX2, ptY2).ptX
+                        ptYs = MyCal.NormalPntToSegLineC(ptX3, ptY3, ptX1, ptY1, ptX2, ptY2).ptY
+                        ptXq = ptX3
+                        ptYq = ptY3
+                        ptXr = ptXs
+                        ptYr = ptYs
+                        dLen1 = Math.Sqrt((ptX2 - ptX1) ^ 2 + (ptY2 - ptY1) ^ 2)
+                        dLen2 = Math.Sqrt((ptXr - ptXq) ^ 2 + (ptYr - ptYq) ^ 2)
                     End If
+
+                End If
+                If bSunpou = True Then
                     'q-rの線を書き込む
                     i = UBound(Hairetsu.sArrayJ)
                     ' The height line is written after an lt3 entry. The lt1 entry written further
@@ -1311,7 +1313,7 @@ Partial Public Class Form1
 
                     sTxtTmp = FrstNum + TtlNum
 
-                    If k + 1 < 10 Then
+                    If Val(sTxtTmp) < 10 Then
                         ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(0, 0).ptX / iScale + dXogise
                     Else
                         ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(0, 0).ptX / iScale + dXogise - ((sTxtTmp.Length * siTxtTypeW / iScale) / 8)
@@ -1331,7 +1333,7 @@ Partial Public Class Form1
 
                     sTxtTmp = FrstNum + TtlNum + 1
 
-                    If k + 1 < 10 Then
+                    If Val(sTxtTmp) < 10 Then
                         ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(1, 0).ptX / iScale + dXogise
                     Else
                         ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(1, 0).ptX / iScale + dXogise - ((sTxtTmp.Length * siTxtTypeW / iScale) / 8)
@@ -1349,7 +1351,7 @@ Partial Public Class Form1
                 ElseIf bRuikei = True Then
                     sTxtTmp = FrstNum + TtlNum
 
-                    If k + 1 < 10 Then
+                    If Val(sTxtTmp) < 10 Then
                         ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(0, 0).ptX / iScale + dXogise
                     Else
                         ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(0, 0).ptX / iScale + dXogise - ((sTxtTmp.Length * siTxtTypeW / iScale) / 8)

@@ -453,70 +453,69 @@ Partial Public Class Form1
 
                 '計算式等を記入する
 
-                If bSunpou = True Then
-                    ' dLen1 and dLen2 become base and height only here, inside bSunpou. When
-                    ' bSunpou is False, the triangle formula below multiplies whatever values they
-                    ' already held.
-                    m = Hairetsu.iLine(0).stPoint.ptX
-                    n = Hairetsu.iLine(0).stPoint.ptY
-                    o = Hairetsu.iLine(0).enPoint.ptX
-                    p = Hairetsu.iLine(0).enPoint.ptY
+                ' Base dLen1 and height dLen2 are computed even when dimensions are off, because
+                ' the formula and the area need them. Only the drawing depends on bSunpou.
+                m = Hairetsu.iLine(0).stPoint.ptX
+                n = Hairetsu.iLine(0).stPoint.ptY
+                o = Hairetsu.iLine(0).enPoint.ptX
+                p = Hairetsu.iLine(0).enPoint.ptY
 
-                    q = Hairetsu.iLine(1).enPoint.ptX
-                    r = Hairetsu.iLine(1).enPoint.ptY
+                q = Hairetsu.iLine(1).enPoint.ptX
+                r = Hairetsu.iLine(1).enPoint.ptY
 
-                    ' (s,t) is the foot of the height from (m,n) onto side (o,p)–(q,r). It is
-                    ' checked against that side, and the height line is drawn from (m,n) to it.
-                    ' The first vertex whose foot lands on its opposite side supplies base dLen1
-                    ' and height dLen2 for the formula.
-                    s = MyCal.NormalPntToSegLineC(m, n, o, p, q, r).ptX
-                    t = MyCal.NormalPntToSegLineC(m, n, o, p, q, r).ptY
+                ' (s,t) is the foot of the height from (m,n) onto side (o,p)–(q,r). It is
+                ' checked against that side, and the height line is drawn from (m,n) to it.
+                ' The first vertex whose foot lands on its opposite side supplies base dLen1
+                ' and height dLen2 for the formula.
+                s = MyCal.NormalPntToSegLineC(m, n, o, p, q, r).ptX
+                t = MyCal.NormalPntToSegLineC(m, n, o, p, q, r).ptY
 
-                    ' The height is taken from a vertex only if its foot lands on the opposite
-                    ' side itself, not on that side's extension.
-                    If MyCal.JdgLineSegPoint(s, t, o, p, q, r) Then
+                ' The height is taken from a vertex only if its foot lands on the opposite
+                ' side itself, not on that side's extension.
+                If MyCal.JdgLineSegPoint(s, t, o, p, q, r) Then
 
-                        vpX0 = m
-                        vpY0 = n
-                        vpX1 = s
-                        vpY1 = t
+                    vpX0 = m
+                    vpY0 = n
+                    vpX1 = s
+                    vpY1 = t
 
-                        dLen1 = Math.Sqrt((q - o) ^ 2 + (r - p) ^ 2)
+                    dLen1 = Math.Sqrt((q - o) ^ 2 + (r - p) ^ 2)
+                    dLen2 = Math.Sqrt((vpX1 - vpX0) ^ 2 + (vpY1 - vpY0) ^ 2)
+
+                Else
+
+                    u = MyCal.NormalPntToSegLineC(o, p, q, r, m, n).ptX
+                    v = MyCal.NormalPntToSegLineC(o, p, q, r, m, n).ptY
+
+                    If MyCal.JdgLineSegPoint(u, v, q, r, m, n) Then
+                        vpX0 = o
+                        vpY0 = p
+                        vpX1 = u
+                        vpY1 = v
+
+                        dLen1 = Math.Sqrt((q - m) ^ 2 + (r - n) ^ 2)
                         dLen2 = Math.Sqrt((vpX1 - vpX0) ^ 2 + (vpY1 - vpY0) ^ 2)
 
                     Else
 
-                        u = MyCal.NormalPntToSegLineC(o, p, q, r, m, n).ptX
-                        v = MyCal.NormalPntToSegLineC(o, p, q, r, m, n).ptY
+                        ' Neither of the first two feet lay on its side, so the height is
+                        ' dropped from (q,r) without a check. In any triangle at most two
+                        ' altitude feet fall outside their sides, so this one lies on v0–v1.
+                        w = MyCal.NormalPntToSegLineC(q, r, m, n, o, p).ptX
+                        x = MyCal.NormalPntToSegLineC(q, r, m, n, o, p).ptY
 
-                        If MyCal.JdgLineSegPoint(u, v, q, r, m, n) Then
-                            vpX0 = o
-                            vpY0 = p
-                            vpX1 = u
-                            vpY1 = v
+                        vpX0 = q
+                        vpY0 = r
+                        vpX1 = w
+                        vpY1 = x
 
-                            dLen1 = Math.Sqrt((q - m) ^ 2 + (r - n) ^ 2)
-                            dLen2 = Math.Sqrt((vpX1 - vpX0) ^ 2 + (vpY1 - vpY0) ^ 2)
-
-                        Else
-
-                            ' Neither of the first two feet lay on its side, so the height is
-                            ' dropped from (q,r) without a check. In any triangle at most two
-                            ' altitude feet fall outside their sides, so this one lies on v0–v1.
-                            w = MyCal.NormalPntToSegLineC(q, r, m, n, o, p).ptX
-                            x = MyCal.NormalPntToSegLineC(q, r, m, n, o, p).ptY
-
-                            vpX0 = q
-                            vpY0 = r
-                            vpX1 = w
-                            vpY1 = x
-
-                            dLen1 = Math.Sqrt((o - m) ^ 2 + (p - n) ^ 2)
-                            dLen2 = Math.Sqrt((vpX1 - vpX0) ^ 2 + (vpY1 - vpY0) ^ 2)
-                            '他の線の線上に頂点があるとき
-                        End If
-
+                        dLen1 = Math.Sqrt((o - m) ^ 2 + (p - n) ^ 2)
+                        dLen2 = Math.Sqrt((vpX1 - vpX0) ^ 2 + (vpY1 - vpY0) ^ 2)
+                        '他の線の線上に頂点があるとき
                     End If
+
+                End If
+                If bSunpou = True Then
 
                     '仮清書き
 
@@ -1467,14 +1466,12 @@ Partial Public Class Form1
 
 
                 If bRuikei = True Then
-                    ' c still holds whatever the last For loop above left in it. The two-digit
-                    ' test below therefore depends on which of those loops ran, not on the marker
-                    ' number.
+                    ' The two-digit test below is on the marker number itself.
                     strY = FrstNum + TtlNum
 
                     '他の3角形に対してのNo.追加２桁目以降を丸数字で記入
 
-                    If c + 1 < 10 Then
+                    If Val(strY) < 10 Then
 
                         ' One-digit numbers are centered on the label point using the same width
                         ' estimate as the room name.
@@ -1482,7 +1479,7 @@ Partial Public Class Form1
 
                     Else
 
-                        ' When c + 1 is 10 or more, the number moves right by an eighth of Len ×
+                        ' When the number is 10 or more, it moves right by an eighth of Len ×
                         ' siTxtTypeW / iScale. That is 0.75 for a two-digit number with siTxtTypeW
                         ' 3 and iScale 1.
                         k = Len(strY) * siTxtTypeW / 2 / iScale - strY.Length * siTxtTypeW / iScale / 8
@@ -1598,7 +1595,7 @@ Partial Public Class Form1
 
                     Else
                         strY = "番号"
-                        ' Under the same leftover-c test, the heading shifts left by an eighth of
+                        ' Under a test on the leftover c, the heading shifts left by an eighth of
                         ' Len × siTxtTypeW / iScale.
                         If c + 1 < 10 Then
                             m = returnPnt(0) + (stTable.TopMdsPst(0).ptX / iScale) + aj
@@ -2353,9 +2350,9 @@ Partial Public Class Form1
 
                     strY = FrstNum + TtlNum
 
-                    ' Under the same leftover-c test, two-digit numbers shift left by an eighth of
-                    ' Len × siTxtTypeW / iScale.
-                    If c + 1 < 10 Then
+                    ' Two-digit numbers shift left by an eighth of Len × siTxtTypeW / iScale, so
+                    ' their circle stays where a one-digit number's does.
+                    If Val(strY) < 10 Then
                         m = returnPnt(0) + (stTable.CntnsPst(0, 0).ptX / iScale) + aj
                     Else
                         m = returnPnt(0) + (stTable.CntnsPst(0, 0).ptX / iScale) + aj - strY.Length * siTxtTypeW / iScale / 8
@@ -2388,7 +2385,7 @@ Partial Public Class Form1
                     '=====
                     strY = FrstNum + TtlNum + 1
 
-                    If c + 1 < 10 Then
+                    If Val(strY) < 10 Then
                         m = returnPnt(0) + (stTable.CntnsPst(1, 0).ptX / iScale) + aj
                     Else
                         m = returnPnt(0) + (stTable.CntnsPst(1, 0).ptX / iScale) + aj - strY.Length * siTxtTypeW / iScale / 8
@@ -2419,7 +2416,7 @@ Partial Public Class Form1
 
                     strY = FrstNum + TtlNum
 
-                    If c + 1 < 10 Then
+                    If Val(strY) < 10 Then
                         m = returnPnt(0) + (stTable.CntnsPst(0, 0).ptX / iScale) + aj
                     Else
                         m = returnPnt(0) + (stTable.CntnsPst(0, 0).ptX / iScale) + aj - strY.Length * siTxtTypeW / iScale / 8
