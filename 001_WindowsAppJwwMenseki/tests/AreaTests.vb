@@ -1,4 +1,4 @@
-''' <summary>J1, J2, J6: the dialog starts behind the trial check, and 決定 writes the area back.</summary>
+''' <summary>The dialog starts behind the trial check, and 決定 writes the area back.</summary>
 Public Class AreaTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>J3, J5: running totals (面積累計) over several starts, cleared by 累積消去, closed by a totals row.</summary>
+''' <summary>Running totals (面積累計) over several starts, cleared by 累積消去, closed by a totals row.</summary>
 Public Class TotalsTests
 
     ''' <summary>One start of the program on an outline with totals on, Form2 answered as given.</summary>

@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' K1, K2: 002's Form1 on the area tables that 001 drew (stubs/jwcad/jwc_temp_002.txt: tables
+''' 002's Form1 on the area tables that 001 drew (stubs/jwcad/jwc_temp_002.txt: tables
 ''' A of 24.00 and B of 6.00), run in one folder as JW_CAD starts it.
 ''' </summary>
 Public Class SumTests
