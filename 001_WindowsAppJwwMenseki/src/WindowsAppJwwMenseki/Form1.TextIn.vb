@@ -1,4 +1,3 @@
-Imports ClassLibraryThings
 Imports System.Drawing.Drawing2D
 Imports System.Text
 Namespace WindowsAppJwwMenseki
@@ -16,11 +15,10 @@ Partial Public Class Form1
     ''' </summary>
     Sub TextIn()
         Dim strArr(9), strArrP(9), strArrD(9) As String
-        Dim s, s1, s2, s4, s5, str1 As String
+        Dim s, s1, s2, s4 As String
         Dim i, ii, iii, j, ij, kk As Integer
         Dim LayPos As Integer
         Dim dLen As Double
-        Dim shpNumAuto As Integer
 
         Dim index(9) As Integer
         Dim Scale(15) As Double '1:25
@@ -29,7 +27,7 @@ Partial Public Class Form1
         If ACADflg = False Then
             Hairetsu.sArrayJ = System.IO.File.ReadAllLines(Hairetsu.sFilePathJ, System.Text.Encoding.Default)
             ij = UBound(Hairetsu.sArrayJ)
-            Dim iriCnt As Integer = 0
+            Dim iRiCnt As Integer = 0
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
                 If Strings.Left(s, 2) = "hn" Then
@@ -55,7 +53,6 @@ Partial Public Class Form1
                 End If
             Next
             'hpの座標をカウントする
-            iRiCnt -= 1
             iRiCnt = 0
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
@@ -184,15 +181,15 @@ Partial Public Class Form1
         Next i
         '形式の判定
         If UBound(Hairetsu.iLine) = 2 Then
-            Hairetsu.ShpNum = 0
+            Hairetsu.ShpNum = SHAPE.SANKAKU
         ElseIf UBound(Hairetsu.iLine) = 3 Then
             ' This is a rectangle test on the lengths in thousands. For example, sides of 3000 and
             ' 2000 give 3 × 2 = 6, which must match dArea within 1, and sides 1 and 3 must match
             ' within 1.
             If (Math.Abs(Hairetsu.dLen1 / 1000 * Hairetsu.dLen2 / 1000 - Hairetsu.dArea) < 1) And (Math.Abs(Hairetsu.dLen1 - Hairetsu.dLen3) < 1) Then
-                Hairetsu.ShpNum = 1
+                Hairetsu.ShpNum = SHAPE.SIKAKU
             Else
-                Hairetsu.ShpNum = 2
+                Hairetsu.ShpNum = SHAPE.DAIKEI
             End If
         Else
             ' Covers five or more sides, and also any outline left with fewer than three segments.
@@ -262,8 +259,6 @@ Partial Public Class Form1
             For ii = 0 To ij
                 s = Hairetsu.sArrayJ(ii)
                 If Strings.Left(s, 3) = "hcw" Then
-                    Dim stringLength As Integer
-                    stringLength = s.Length
                     ' The tag must be followed by at least ten spaces. The nine fields between
                     ' them go to strArr(0..8), and the rest of the line goes to strArr(9). Fewer
                     ' spaces make IndexOf return -1 and Substring throw.
@@ -283,8 +278,6 @@ Partial Public Class Form1
                 s = Hairetsu.sArrayJ(ii)
                 ' Same split as hcw, into strArrP.
                 If Strings.Left(s, 3) = "hch" Then
-                    Dim stringLength As Integer
-                    stringLength = s.Length
                     index(0) = s.IndexOf(" ", 3) '開始位置を計算
                     For i = 1 To 9
                         index(i) = s.IndexOf(" ", index(i - 1) + 1)
@@ -301,8 +294,6 @@ Partial Public Class Form1
                 s = Hairetsu.sArrayJ(ii)
                 ' Same split as hcw, into strArrD.
                 If Strings.Left(s, 3) = "hcd" Then
-                    Dim stringLength As Integer
-                    stringLength = s.Length
                     index(0) = s.IndexOf(" ", 3) '開始位置を計算
                     For i = 1 To 9
                         index(i) = s.IndexOf(" ", index(i - 1) + 1)
