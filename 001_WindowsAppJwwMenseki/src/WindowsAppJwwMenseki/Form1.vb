@@ -1,5 +1,3 @@
-Imports JW
-
 Namespace WindowsAppJwwMenseki
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
@@ -43,7 +41,7 @@ Partial Public Class Form1
         If IsDisposed Then Exit Sub
         TableMake(0, ACADflg)
 
-        If ACADflg = 0 Then
+        If ACADflg = False Then
             TextOut(0)
         Else
             AcadOut(0)
@@ -60,7 +58,7 @@ Partial Public Class Form1
             ReDim Preserve sArrayD2(iReadNum + 6)
 
 
-            If ShpNum = 0 Then
+            If ShpNum = SHAPE.SANKAKU Then
                 ' Record number. With no file, FrstNum is the start from TextBox4 and TtlNum is 0.
                 ' Otherwise FrstNum is 0 and TtlNum is the previous number. For example, start 5
                 ' gives 6, and previous 6 gives 7.
@@ -75,7 +73,7 @@ Partial Public Class Form1
                 Else
                     sArrayD2(iReadNum + 5) = 1
                 End If
-            ElseIf ShpNum = 1 Then
+            ElseIf ShpNum = SHAPE.SIKAKU Then
                 sArrayD2(iReadNum + 1) = FrstNum + TtlNum + 1 ' ２辺の場合
                 sArrayD2(iReadNum + 2) = dLen1
                 sArrayD2(iReadNum + 3) = dLen2
@@ -85,7 +83,7 @@ Partial Public Class Form1
                 Else
                     sArrayD2(iReadNum + 5) = 1
                 End If
-            ElseIf ShpNum = 2 Then
+            ElseIf ShpNum = SHAPE.DAIKEI Then
                 ' The three-sided entry advances the number by 2 instead of 1.
                 sArrayD2(iReadNum + 1) = FrstNum + TtlNum + 2 '３辺の場合
                 sArrayD2(iReadNum + 2) = dLen1
@@ -159,9 +157,9 @@ Partial Public Class Form1
                 'フォームを表示して、最終行か入力を継続するか
                 If iRepeat = 0 Then
                     ' For example, 1234.5 shows as 1,234.50㎡.
-                    MyForm2.Label1.Text = "面積：" & Format(dAreaSum, "#,##0.00").ToString + "㎡"  '追記 9/17
+                    MyForm2.Label1.Text = "面積：" & Format(dAreaSum, "#,##0.00") + "㎡"  '追記 9/17
                 Else
-                    MyForm2.Label1.Text = "累積面積：" & Format(dAreaSum, "#,##0.00").ToString + "㎡"  '追記 9/17
+                    MyForm2.Label1.Text = "累積面積：" & Format(dAreaSum, "#,##0.00") + "㎡"  '追記 9/17
                 End If
                 ' ShowDialog blocks until the form closes. GetFlg then gives 1 to continue, 2 for
                 ' the last item, or 3 to stop.
@@ -188,7 +186,7 @@ Partial Public Class Form1
 
                         TableMake(1, ACADflg)
 
-                        If ACADflg = 0 Then
+                        If ACADflg = False Then
                             TextOut(1)
                         Else
                             AcadOut(2)      'Purge
@@ -328,7 +326,7 @@ Partial Public Class Form1
 
                     ' The table is written out before Purge and before both files are cleared.
                     TableMake(1, ACADflg)              'Purgeしない出力
-                    If ACADflg = 0 Then
+                    If ACADflg = False Then
                         TextOut(1)
                     Else
                         AcadOut(1)                     'Purgeしない出力
