@@ -116,12 +116,10 @@ Module Hairetsu
     Public strA As String
     Public strB As String
     Public sTextH As Single
-    Public flg As Integer
     ''' <summary>
     ''' Holds a ROUND value. It stays 0, which matches no member, until Form9's OK sets it.
     ''' </summary>
     Public iRound As Integer
     Public LastPnt As Double
-    Public dTest1 As String
 End Module
 End Namespace
