@@ -733,7 +733,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0")
                 ElseIf Hairetsu.iDecimal = 1 Then
                     If Hairetsu.iRound = 2 Then
                         iSumAft = Math.Ceiling(Double.Parse(sStrOtpt) * 10 - 0.0000001) / 10
@@ -742,7 +742,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.0").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.0")
                 ElseIf Hairetsu.iDecimal = 2 Then
                     If Hairetsu.iRound = 2 Then
                         ' Without the nudge, 1.1 * 100 is 110.00000000000001 and Ceiling at two
@@ -755,7 +755,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.00").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.00")
                 ElseIf Hairetsu.iDecimal = 3 Then
                     If Hairetsu.iRound = 2 Then
                         iSumAft = Math.Ceiling(Double.Parse(sStrOtpt) * 1000 - 0.0000001) / 1000
@@ -764,7 +764,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.000").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.000")
                 ElseIf Hairetsu.iDecimal = 4 Then
                     If Hairetsu.iRound = 2 Then
                         ' The nudge grows with the scale factor, so in original units it is 1e-10
@@ -777,7 +777,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.0000").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.0000")
                 ElseIf Hairetsu.iDecimal = 5 Then
                     If Hairetsu.iRound = 2 Then
                         iSumAft = Math.Ceiling(Double.Parse(sStrOtpt) * 100000 - 0.00001) / 100000
@@ -786,7 +786,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.00000").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.00000")
                 ElseIf Hairetsu.iDecimal = 6 Then
                     If Hairetsu.iRound = 2 Then
                         iSumAft = Math.Ceiling(Double.Parse(sStrOtpt) * 1000000 - 0.0001) / 1000000
@@ -795,7 +795,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.000000").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.000000")
                 Else
                     If Hairetsu.iRound = 2 Then
                         iSumAft = Math.Ceiling(Double.Parse(sStrOtpt) * 1000000 - 0.0001) / 1000000
@@ -804,7 +804,7 @@ Public Class Form1
                     Else
                         iSumAft = Double.Parse(sStrOtpt)
                     End If
-                    sStrOtpt = Format(iSumAft, "#,##0.000000").ToString()
+                    sStrOtpt = Format(iSumAft, "#,##0.000000")
                 End If
 
                 ' This is the integer part of the rounded value; Double.Parse accepts the
@@ -945,7 +945,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0")
                         ' At zero decimals the last kept digit is left of the point. Example:
                         ' "12.7" gives sSporG "2", sSporY "1" and sSporK "".
                         If Hairetsu.iDecimal < iKon Then
@@ -978,7 +978,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.0").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.0")
                         If Hairetsu.iDecimal < iKon Then
                             ' Example at one decimal: "12.345" gives sSporG "3", sSporY "2" (the
                             ' point is skipped), sSporK "1" and sSporS "".
@@ -1007,7 +1007,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.00").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.00")
                         If Hairetsu.iDecimal < iKon Then
                             sSporG = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 1), 1)
                             sSporY = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 2), 1)
@@ -1030,7 +1030,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.000").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.000")
                         If Hairetsu.iDecimal < iKon Then
                             sSporG = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 1), 1)
                             sSporY = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 2), 1)
@@ -1049,7 +1049,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.0000").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.0000")
                         If Hairetsu.iDecimal < iKon Then
                             sSporG = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 1), 1)
                             sSporY = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 2), 1)
@@ -1064,7 +1064,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.00000").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.00000")
                         If Hairetsu.iDecimal < iKon Then
                             sSporG = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 1), 1)
                             sSporY = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 2), 1)
@@ -1079,7 +1079,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.000000").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.000000")
                         If Hairetsu.iDecimal < iKon Then
                             sSporG = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 1), 1)
                             sSporY = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - Hairetsu.iDecimal + 2), 1)
@@ -1094,7 +1094,7 @@ Public Class Form1
                         Else
                             iSumAft = Double.Parse(sStrOtpt)
                         End If
-                        sStrOtpt = Format(iSumAft, "#,##0.000000").ToString()
+                        sStrOtpt = Format(iSumAft, "#,##0.000000")
                         If 6 < iKon Then
                             sSporG = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - 6 + 1), 1)
                             sSporY = Strings.Left(Strings.Right(Hairetsu.stShukei(j).Menseki, iKon - 6 + 2), 1)
@@ -1623,56 +1623,56 @@ Public Class Form1
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum + 0.0000001)
             End If
-            sStrOtpt = Format(iSum, "#,##0").ToString()
+            sStrOtpt = Format(iSum, "#,##0")
         ElseIf Hairetsu.iDecimal = 1 Then
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 10 - 0.0000001) / 10
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 10 + 0.0000001) / 10
             End If
-            sStrOtpt = Format(iSum, "#,##0.0").ToString()
+            sStrOtpt = Format(iSum, "#,##0.0")
         ElseIf Hairetsu.iDecimal = 2 Then
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 100 - 0.0000001) / 100
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 100 + 0.0000001) / 100
             End If
-            sStrOtpt = Format(iSum, "#,##0.00").ToString()
+            sStrOtpt = Format(iSum, "#,##0.00")
         ElseIf Hairetsu.iDecimal = 3 Then
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 1000 - 0.0000001) / 1000
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 1000 + 0.0000001) / 1000
             End If
-            sStrOtpt = Format(iSum, "#,##0.000").ToString()
+            sStrOtpt = Format(iSum, "#,##0.000")
         ElseIf Hairetsu.iDecimal = 4 Then
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 10000 - 0.000001) / 10000
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 10000 + 0.000001) / 10000
             End If
-            sStrOtpt = Format(iSum, "#,##0.0000").ToString()
+            sStrOtpt = Format(iSum, "#,##0.0000")
         ElseIf Hairetsu.iDecimal = 5 Then
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 100000 - 0.00001) / 100000
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 100000 + 0.00001) / 100000
             End If
-            sStrOtpt = Format(iSum, "#,##0.00000").ToString()
+            sStrOtpt = Format(iSum, "#,##0.00000")
         ElseIf Hairetsu.iDecimal = 6 Then
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 1000000 - 0.0001) / 1000000
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 1000000 + 0.0001) / 1000000
             End If
-            sStrOtpt = Format(iSum, "#,##0.000000").ToString()
+            sStrOtpt = Format(iSum, "#,##0.000000")
         Else
             If Hairetsu.iRound = 2 Then
                 iSum = Math.Ceiling(iSum * 1000000 - 0.0001) / 1000000
             ElseIf Hairetsu.iRound = 3 Then
                 iSum = Math.Floor(iSum * 1000000 + 0.0001) / 1000000
             End If
-            sStrOtpt = Format(iSum, "#,##0.000000").ToString()
+            sStrOtpt = Format(iSum, "#,##0.000000")
         End If
         If Val(sStrOtpt) < 0 Then
             If sSaru.Length = 0 Then
