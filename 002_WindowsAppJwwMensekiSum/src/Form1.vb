@@ -56,7 +56,6 @@ Public Class Form1
         For i = 1 To 15
             isprt(i) = sLayerScale.IndexOf(" ", isprt(i - 1) + 1)
         Next
-        i = 0
         For i = 0 To 14
             sLayer(i) = sLayerScale.Substring(isprt(i) + 1, isprt(i + 1) - isprt(i) - 1)
         Next
@@ -81,7 +80,6 @@ Public Class Form1
         For i = 1 To 4
             isprt(i) = sLayerScale.IndexOf(" ", isprt(i - 1) + 1)
         Next
-        i = 0
         For i = 0 To 3
             sLayer(i) = sLayerScale.Substring(isprt(i) + 1, isprt(i + 1) - isprt(i) - 1)
         Next
@@ -329,7 +327,6 @@ Public Class Form1
                     For j = 1 To 9
                         iPsnPrt(j) = sCngScl.IndexOf(" ", iPsnPrt(j - 1) + 1)
                     Next
-                    j = 0
                     For j = 1 To 9
                         sLyrPrt(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
                     Next
@@ -348,7 +345,6 @@ Public Class Form1
                     For j = 1 To 9
                         iPsnPrt(j) = sCngScl.IndexOf(" ", iPsnPrt(j - 1) + 1)
                     Next
-                    j = 0
                     For j = 1 To 9
                         sCeiSum(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
                     Next
@@ -366,7 +362,6 @@ Public Class Form1
                     For j = 1 To 9
                         iPsnPrt(j) = sCngScl.IndexOf(" ", iPsnPrt(j - 1) + 1)
                     Next
-                    j = 0
                     For j = 1 To 9
                         sCeiBData(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
                     Next
@@ -1700,7 +1695,6 @@ Public Class Form1
             End If
         End If
 
-        sStrOtpt = sStrOtpt
         ' Same right alignment to six characters as the row values.
         dRunWdth = Hairetsu.stTable.BtmSumPst(1).ptX / Hairetsu.iScale + iAojust + (6 - iKty) * (Hairetsu.siTxtTypeW + Hairetsu.siTxtTypeD) / Hairetsu.iScale / 2
         dRunHght = Hairetsu.stTable.BtmSumPst(1).ptY / Hairetsu.iScale
