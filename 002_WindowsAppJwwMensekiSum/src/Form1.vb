@@ -27,8 +27,6 @@ Public Class Form1
         End Set
     End Property
 
-    Dim iLyrNm(15) As Double
-    Dim iCngScale As Double
     Dim sLayerG As String
     Dim sLayerY As String
     ''' <summary>
@@ -48,7 +46,6 @@ Public Class Form1
         Dim i As Integer
         Dim isprt(15) As Integer
         Dim sLayer(15) As String
-        Dim iMoji As Integer = sLayerScale.Length
         i = 0
         ' Searching from index 2 skips the two-character tag, so isprt(0) is the space right after
         ' it.
@@ -74,7 +71,6 @@ Public Class Form1
         Dim i As Integer
         Dim isprt(4) As Integer
         Dim sLayer(4) As String
-        Dim iMoji As Integer = sLayerScale.Length
         i = 0
         isprt(i) = sLayerScale.IndexOf(" ", 2)
         For i = 1 To 4
@@ -223,7 +219,6 @@ Public Class Form1
         Dim sLyrScl As String
         Dim sCngScl As String
         Dim iCngScale(15) As Double
-        Dim iRatNum(3) As Double
         Dim iPsnPrt(9) As Integer
         Dim sCeiBData(9) As String
         Dim sCeiBPrt(4) As String
@@ -296,7 +291,7 @@ Public Class Form1
             End If
 
             ' The last "hs" line supplies the sixteen per-group scales. With no such line, sLyrScl
-            ' is Nothing and LayerSep throws NullReferenceException on .Length.
+            ' is Nothing and LayerSep throws NullReferenceException on IndexOf.
             For i = 0 To iY
                 sLine = Hairetsu.sArrayJ(i)
                 If Strings.Left(sLine, 2) = "hs" Then
@@ -320,7 +315,6 @@ Public Class Form1
                 sLine = Hairetsu.sArrayJ(i)
                 If Strings.Left(sLine, 3) = "hcw" Then
                     sCngScl = sLine
-                    Dim iMoji As Integer = sCngScl.Length
                     j = 0
                     ' Searching from index 3 skips the three-character tag.
                     iPsnPrt(j) = sCngScl.IndexOf(" ", 3)
@@ -339,7 +333,6 @@ Public Class Form1
                 sLine = Hairetsu.sArrayJ(i)
                 If Strings.Left(sLine, 3) = "hch" Then
                     sCngScl = sLine
-                    Dim iMoji As Integer = sCngScl.Length
                     j = 0
                     iPsnPrt(j) = sCngScl.IndexOf(" ", 3)
                     For j = 1 To 9
@@ -356,7 +349,6 @@ Public Class Form1
                 sLine = Hairetsu.sArrayJ(i)
                 If Strings.Left(sLine, 3) = "hcd" Then
                     sCngScl = sLine
-                    Dim iMoji As Integer = sCngScl.Length
                     j = 0
                     iPsnPrt(j) = sCngScl.IndexOf(" ", 3)
                     For j = 1 To 9
@@ -606,9 +598,6 @@ Public Class Form1
     ''' and the rounded total, ending with "#".
     ''' </summary>
     Sub TextOut()
-        Dim iCngScale(15) As Double
-        Dim iRatNum(3) As Double
-
         Dim i As Integer
         Dim iY As Integer = UBound(Hairetsu.sArrayJ)
         Dim j As Integer
