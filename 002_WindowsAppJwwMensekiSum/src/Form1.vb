@@ -215,18 +215,18 @@ Public Class Form1
     Sub TextIn()
         Dim i, j, t, k, m As Integer
         Dim sLine, s1 As String
-        Dim sLyrPrt(9) As String
+        Dim sTxtWPrt(9) As String
         Dim sLyrScl As String
         Dim sCngScl As String
         Dim iCngScale(15) As Double
         Dim iPsnPrt(9) As Integer
-        Dim sCeiBData(9) As String
+        Dim sTxtDPrt(9) As String
         Dim sCeiBPrt(4) As String
         Dim sTrg(4) As String
         Dim sHAve(4) As String
         Dim sCeieG(4) As String
         Dim sCeiEB(4) As String
-        Dim sCeiSum(9) As String
+        Dim sTxtHPrt(9) As String
 
         ' Encoding.Default is the system ANSI code page on .NET Framework; TextOut writes with the
         ' same encoding.
@@ -322,11 +322,11 @@ Public Class Form1
                         iPsnPrt(j) = sCngScl.IndexOf(" ", iPsnPrt(j - 1) + 1)
                     Next
                     For j = 1 To 9
-                        sLyrPrt(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
+                        sTxtWPrt(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
                     Next
                     j = 10
                     ' The tenth field keeps its leading space.
-                    sLyrPrt(9) = sCngScl.Substring(iPsnPrt(j - 1))
+                    sTxtWPrt(9) = sCngScl.Substring(iPsnPrt(j - 1))
                 End If
             Next i
             For i = 0 To iY
@@ -339,10 +339,10 @@ Public Class Form1
                         iPsnPrt(j) = sCngScl.IndexOf(" ", iPsnPrt(j - 1) + 1)
                     Next
                     For j = 1 To 9
-                        sCeiSum(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
+                        sTxtHPrt(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
                     Next
                     j = 10
-                    sCeiSum(9) = sCngScl.Substring(iPsnPrt(j - 1))
+                    sTxtHPrt(9) = sCngScl.Substring(iPsnPrt(j - 1))
                 End If
             Next i
             For i = 0 To iY
@@ -355,28 +355,28 @@ Public Class Form1
                         iPsnPrt(j) = sCngScl.IndexOf(" ", iPsnPrt(j - 1) + 1)
                     Next
                     For j = 1 To 9
-                        sCeiBData(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
+                        sTxtDPrt(j - 1) = sCngScl.Substring(iPsnPrt(j - 1) + 1, iPsnPrt(j) - iPsnPrt(j - 1) - 1)
                     Next
                     j = 10
-                    sCeiBData(9) = sCngScl.Substring(iPsnPrt(j - 1))
+                    sTxtDPrt(9) = sCngScl.Substring(iPsnPrt(j - 1))
                 End If
             Next i
 
             ' Text type n reads field n-1, so type 10 reads field 9.
             If Hairetsu.iTxtType = 0 Then
-                Hairetsu.siTxtTypeW = sLyrPrt(0)
+                Hairetsu.siTxtTypeW = sTxtWPrt(0)
             Else
-                Hairetsu.siTxtTypeW = sLyrPrt(Hairetsu.iTxtType - 1)
+                Hairetsu.siTxtTypeW = sTxtWPrt(Hairetsu.iTxtType - 1)
             End If
             If Hairetsu.iTxtType = 0 Then
-                Hairetsu.siTxtTypeH = sCeiSum(0)
+                Hairetsu.siTxtTypeH = sTxtHPrt(0)
             Else
-                Hairetsu.siTxtTypeH = sCeiSum(Hairetsu.iTxtType - 1)
+                Hairetsu.siTxtTypeH = sTxtHPrt(Hairetsu.iTxtType - 1)
             End If
             If Hairetsu.iTxtType = 0 Then
-                Hairetsu.siTxtTypeD = sCeiBData(0)
+                Hairetsu.siTxtTypeD = sTxtDPrt(0)
             Else
-                Hairetsu.siTxtTypeD = sCeiBData(Hairetsu.iTxtType - 1)
+                Hairetsu.siTxtTypeD = sTxtDPrt(Hairetsu.iTxtType - 1)
             End If
 
         Else
