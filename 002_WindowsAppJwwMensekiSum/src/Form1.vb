@@ -223,7 +223,7 @@ Public Class Form1
         Dim sTxtDPrt(9) As String
         Dim sCeiBPrt(4) As String
         Dim sTrg(4) As String
-        Dim sHAve(4) As String
+        Dim sBngPrt(4) As String
         Dim sCeieG(4) As String
         Dim sCeiEB(4) As String
         Dim sTxtHPrt(9) As String
@@ -447,13 +447,13 @@ Public Class Form1
                     If Not k = i And Regex.IsMatch(sDimArray(k), "番号") Then
                         t = 0
                         For Each s1 In StrngSep(sDimArrayBk(k))
-                            sHAve(t) = s1
+                            sBngPrt(t) = s1
                             t = t + 1
                         Next
                         ' y is compared as strings, so "10" and "10.0" count as different lines. x
                         ' is subtracted as numbers through late-bound conversion. Example: RatW 1
                         ' at scale 100 (iScale 0.01) gives a limit of 39 / 0.01 = 3900.
-                        If sTrg(1) = sHAve(1) And Math.Abs(sTrg(0) - sHAve(0)) < 39 * RatW / Hairetsu.iScale Then
+                        If sTrg(1) = sBngPrt(1) And Math.Abs(sTrg(0) - sBngPrt(0)) < 39 * RatW / Hairetsu.iScale Then
                             j = 1
                         End If
                     End If
@@ -604,7 +604,7 @@ Public Class Form1
         Dim sStrOtpt As String
         Dim iF1 As Integer
 
-        Dim iSum, iAojust As Double
+        Dim iSum, iAdjust As Double
         Dim sSumChk, sSumAft, sSaru, sSumYon As String
         Dim iSumAft As Double
         Dim iChk, iChk2, iChk3, iChk4 As Integer
@@ -650,15 +650,15 @@ Public Class Form1
         Hairetsu.sArrayJ(iY) = "lt" & 1
         ReDim Preserve Hairetsu.sArrayJ(iY + 1)
 
-        ' iAojust stays 0. It is the x offset added to every table-based position written below.
-        iAojust = 0
+        ' iAdjust stays 0. It is the x offset added to every table-based position written below.
+        iAdjust = 0
         ' Table lines are written as "x1 y1 x2 y2". Dividing by iScale turns table coordinates
         ' into drawing units; example: 30 at iScale 0.01 is written as 3000.
         For i = 0 To UBound(Hairetsu.stTable.Rows)
-            dRunWdth = Hairetsu.stTable.Rows(i).stPoint.ptX / Hairetsu.iScale + iAojust
+            dRunWdth = Hairetsu.stTable.Rows(i).stPoint.ptX / Hairetsu.iScale + iAdjust
             dRunHght = Hairetsu.stTable.Rows(i).stPoint.ptY / Hairetsu.iScale
 
-            dRunWdt2 = Hairetsu.stTable.Rows(i).enPoint.ptX / Hairetsu.iScale + iAojust
+            dRunWdt2 = Hairetsu.stTable.Rows(i).enPoint.ptX / Hairetsu.iScale + iAdjust
             dRunHgt2 = Hairetsu.stTable.Rows(i).enPoint.ptY / Hairetsu.iScale
 
             iY = UBound(Hairetsu.sArrayJ)
@@ -667,10 +667,10 @@ Public Class Form1
         Next
 
         For i = 0 To UBound(Hairetsu.stTable.Columns)
-            dRunWdth = Hairetsu.stTable.Columns(i).stPoint.ptX / Hairetsu.iScale + iAojust
+            dRunWdth = Hairetsu.stTable.Columns(i).stPoint.ptX / Hairetsu.iScale + iAdjust
             dRunHght = Hairetsu.stTable.Columns(i).stPoint.ptY / Hairetsu.iScale
 
-            dRunWdt2 = Hairetsu.stTable.Columns(i).enPoint.ptX / Hairetsu.iScale + iAojust
+            dRunWdt2 = Hairetsu.stTable.Columns(i).enPoint.ptX / Hairetsu.iScale + iAdjust
             dRunHgt2 = Hairetsu.stTable.Columns(i).enPoint.ptY / Hairetsu.iScale
 
             iY = UBound(Hairetsu.sArrayJ)
@@ -681,7 +681,7 @@ Public Class Form1
         ' The title is written only when a name is set.
         If Not Hairetsu.sSitsuName = "" Then
             sStrOtpt = Hairetsu.sSitsuName
-            dRunWdth = Hairetsu.stTable.MidashPst.ptX / Hairetsu.iScale + iAojust
+            dRunWdth = Hairetsu.stTable.MidashPst.ptX / Hairetsu.iScale + iAdjust
             dRunHght = Hairetsu.stTable.MidashPst.ptY / Hairetsu.iScale
             iY = UBound(Hairetsu.sArrayJ)
             ' Uses the same ch x y 1 0 "text shape that StrngSep parses.
@@ -693,7 +693,7 @@ Public Class Form1
         ' Row j uses CntnsPst(j, 0) for its heading and CntnsPst(j, 1) for its area.
         For j = 0 To Hairetsu.iTblNum - 1
             sStrOtpt = Hairetsu.stShukei(j).Midash
-            dRunWdth = Hairetsu.stTable.CntnsPst(j, 0).ptX / Hairetsu.iScale + iAojust
+            dRunWdth = Hairetsu.stTable.CntnsPst(j, 0).ptX / Hairetsu.iScale + iAdjust
             dRunHght = Hairetsu.stTable.CntnsPst(j, 0).ptY / Hairetsu.iScale
             iY = UBound(Hairetsu.sArrayJ)
             Hairetsu.sArrayJ(iY) = "ch " & dRunWdth & " " & dRunHght & " " & 1 & " " & 0 & " " & Chr(34) & sStrOtpt
@@ -827,7 +827,7 @@ Public Class Form1
                 ' steps of (siTxtTypeW + siTxtTypeD)/iScale/2, the character step used for every
                 ' mark below. Example: "123.45" has iKty 3 and moves 3 steps; "12,345.00" does not
                 ' move.
-                dRunWdth = Hairetsu.stTable.CntnsPst(j, 1).ptX / Hairetsu.iScale + iAojust + (6 - iKty) * (Hairetsu.siTxtTypeW + Hairetsu.siTxtTypeD) / Hairetsu.iScale / 2
+                dRunWdth = Hairetsu.stTable.CntnsPst(j, 1).ptX / Hairetsu.iScale + iAdjust + (6 - iKty) * (Hairetsu.siTxtTypeW + Hairetsu.siTxtTypeD) / Hairetsu.iScale / 2
                 dRunHght = Hairetsu.stTable.CntnsPst(j, 1).ptY / Hairetsu.iScale
                 iY = UBound(Hairetsu.sArrayJ)
                 Hairetsu.sArrayJ(iY) = "ch " & dRunWdth & " " & dRunHght & " " & 1 & " " & 0 & " " & Chr(34) & sStrOtpt
@@ -1592,7 +1592,7 @@ Public Class Form1
 
         ' Total row: the label goes at BtmSumPst(0) and the value at BtmSumPst(1).
         sStrOtpt = "合計(㎡)"
-        dRunWdth = Hairetsu.stTable.BtmSumPst(0).ptX / Hairetsu.iScale + iAojust
+        dRunWdth = Hairetsu.stTable.BtmSumPst(0).ptX / Hairetsu.iScale + iAdjust
         dRunHght = Hairetsu.stTable.BtmSumPst(0).ptY / Hairetsu.iScale
         iY = UBound(Hairetsu.sArrayJ)
         Hairetsu.sArrayJ(iY) = "ch " & dRunWdth & " " & dRunHght & " " & 1 & " " & 0 & " " & Chr(34) & sStrOtpt
@@ -1685,7 +1685,7 @@ Public Class Form1
         End If
 
         ' Same right alignment to six characters as the row values.
-        dRunWdth = Hairetsu.stTable.BtmSumPst(1).ptX / Hairetsu.iScale + iAojust + (6 - iKty) * (Hairetsu.siTxtTypeW + Hairetsu.siTxtTypeD) / Hairetsu.iScale / 2
+        dRunWdth = Hairetsu.stTable.BtmSumPst(1).ptX / Hairetsu.iScale + iAdjust + (6 - iKty) * (Hairetsu.siTxtTypeW + Hairetsu.siTxtTypeD) / Hairetsu.iScale / 2
         dRunHght = Hairetsu.stTable.BtmSumPst(1).ptY / Hairetsu.iScale
         iY = UBound(Hairetsu.sArrayJ)
         Hairetsu.sArrayJ(iY) = "ch " & dRunWdth & " " & dRunHght & " " & 1 & " " & 0 & " " & Chr(34) & sStrOtpt
