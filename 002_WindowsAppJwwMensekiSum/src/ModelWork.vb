@@ -1,16 +1,16 @@
 Module ModelWork
     ''' <summary>
-    ''' Lays out the summary table as bands 4*MMM high. With text height 3, RowNum 2 and a room-name
+    ''' Lays out the summary table as bands 4*RatH high. With text height 3, RowNum 2 and a room-name
     ''' row, each band is 4 high and the lines run from y 0 down to -16.
     ''' </summary>
     Sub TableMake(RowNum As Integer, ACADflg As Boolean)
         Dim i As Integer, iAllRows As Integer
-        Dim MMM As Double, DMY As Double
+        Dim RatH As Double, RatW As Double
         Dim iAcadMdsMvY As Single
         ' The grid unit is a third of the text height and width, so the whole table scales with
         ' the text type.
-        MMM = Hairetsu.siTxtTypeH / 3
-        DMY = Hairetsu.siTxtTypeW / 3
+        RatH = Hairetsu.siTxtTypeH / 3
+        RatW = Hairetsu.siTxtTypeW / 3
         If ACADflg = True Then
             ' Under AutoCAD, text moves up by 0.15 of a text height. Only text positions get this
             ' shift, never the lines.
@@ -29,54 +29,54 @@ Module ModelWork
         ReDim Hairetsu.stTable.Rows(iAllRows)
         ReDim Hairetsu.stTable.CntnsPst(iAllRows, 2)
         ReDim Hairetsu.stTable.BtmSumPst(1)
-        Hairetsu.stTable.Pitch = 4 * MMM
+        Hairetsu.stTable.Pitch = 4 * RatH
         For i = 0 To iAllRows
-            Hairetsu.stTable.Rows(i).stPoint.ptX = 0 * DMY
-            Hairetsu.stTable.Rows(i).stPoint.ptY = -4 * i * MMM
-            Hairetsu.stTable.Rows(i).enPoint.ptX = 60 * DMY
-            Hairetsu.stTable.Rows(i).enPoint.ptY = -4 * i * MMM
+            Hairetsu.stTable.Rows(i).stPoint.ptX = 0 * RatW
+            Hairetsu.stTable.Rows(i).stPoint.ptY = -4 * i * RatH
+            Hairetsu.stTable.Rows(i).enPoint.ptX = 60 * RatW
+            Hairetsu.stTable.Rows(i).enPoint.ptY = -4 * i * RatH
         Next
         Hairetsu.stTable.Columns(0).stPoint.ptX = 0 'A柱とB柱の図始点x
         Hairetsu.stTable.Columns(0).stPoint.ptY = 0  'A柱とB柱の図始点y
         Hairetsu.stTable.Columns(0).enPoint.ptX = 0 'A柱とB柱の図終点x
-        Hairetsu.stTable.Columns(0).enPoint.ptY = -4 * iAllRows * MMM  'A柱とB柱の図終点y
-        Hairetsu.stTable.Columns(1).stPoint.ptX = 30 * DMY
+        Hairetsu.stTable.Columns(0).enPoint.ptY = -4 * iAllRows * RatH  'A柱とB柱の図終点y
+        Hairetsu.stTable.Columns(1).stPoint.ptX = 30 * RatW
         ' With room names shown, the middle divider starts below the first band, so that band
         ' spans the full width.
         If Hairetsu.bSitsu = True Then '室名を記載
-            Hairetsu.stTable.Columns(1).stPoint.ptY = -4 * MMM
+            Hairetsu.stTable.Columns(1).stPoint.ptY = -4 * RatH
         Else
             Hairetsu.stTable.Columns(1).stPoint.ptY = 0
         End If
-        Hairetsu.stTable.Columns(1).enPoint.ptX = 30 * DMY
-        Hairetsu.stTable.Columns(1).enPoint.ptY = -4 * iAllRows * MMM
-        Hairetsu.stTable.Columns(2).stPoint.ptX = 60 * DMY 'B柱とC柱の図始点x
-        Hairetsu.stTable.Columns(2).stPoint.ptY = 0 * MMM  'B柱とC柱の図始点y
-        Hairetsu.stTable.Columns(2).enPoint.ptX = 60 * DMY 'B柱とC柱の図終点x
-        Hairetsu.stTable.Columns(2).enPoint.ptY = -4 * iAllRows * MMM  'B柱とC柱の図終点y
-        Hairetsu.stTable.MidashPst.ptX = 3 * DMY
-        ' Heading and total text sit 0.4*MMM above the lower line of their band.
-        Hairetsu.stTable.MidashPst.ptY = -3.6 * MMM + iAcadMdsMvY
+        Hairetsu.stTable.Columns(1).enPoint.ptX = 30 * RatW
+        Hairetsu.stTable.Columns(1).enPoint.ptY = -4 * iAllRows * RatH
+        Hairetsu.stTable.Columns(2).stPoint.ptX = 60 * RatW 'B柱とC柱の図始点x
+        Hairetsu.stTable.Columns(2).stPoint.ptY = 0 * RatH  'B柱とC柱の図始点y
+        Hairetsu.stTable.Columns(2).enPoint.ptX = 60 * RatW 'B柱とC柱の図終点x
+        Hairetsu.stTable.Columns(2).enPoint.ptY = -4 * iAllRows * RatH  'B柱とC柱の図終点y
+        Hairetsu.stTable.MidashPst.ptX = 3 * RatW
+        ' Heading and total text sit 0.4*RatH above the lower line of their band.
+        Hairetsu.stTable.MidashPst.ptY = -3.6 * RatH + iAcadMdsMvY
         If Hairetsu.bSitsu = True Then
             ' Contents start one band lower when the room-name row is shown.
             For i = 0 To RowNum
-                Hairetsu.stTable.CntnsPst(i, 0).ptX = 5 * DMY
-                Hairetsu.stTable.CntnsPst(i, 0).ptY = (-8 - 4 * i) * MMM + iAcadMdsMvY
-                Hairetsu.stTable.CntnsPst(i, 1).ptX = 35 * DMY
-                Hairetsu.stTable.CntnsPst(i, 1).ptY = (-8 - 4 * i) * MMM + iAcadMdsMvY
+                Hairetsu.stTable.CntnsPst(i, 0).ptX = 5 * RatW
+                Hairetsu.stTable.CntnsPst(i, 0).ptY = (-8 - 4 * i) * RatH + iAcadMdsMvY
+                Hairetsu.stTable.CntnsPst(i, 1).ptX = 35 * RatW
+                Hairetsu.stTable.CntnsPst(i, 1).ptY = (-8 - 4 * i) * RatH + iAcadMdsMvY
             Next
         Else
             For i = 0 To RowNum
-                Hairetsu.stTable.CntnsPst(i, 0).ptX = 5 * DMY
-                Hairetsu.stTable.CntnsPst(i, 0).ptY = (-4 - 4 * i) * MMM + iAcadMdsMvY
-                Hairetsu.stTable.CntnsPst(i, 1).ptX = 35 * DMY
-                Hairetsu.stTable.CntnsPst(i, 1).ptY = (-4 - 4 * i) * MMM + iAcadMdsMvY
+                Hairetsu.stTable.CntnsPst(i, 0).ptX = 5 * RatW
+                Hairetsu.stTable.CntnsPst(i, 0).ptY = (-4 - 4 * i) * RatH + iAcadMdsMvY
+                Hairetsu.stTable.CntnsPst(i, 1).ptX = 35 * RatW
+                Hairetsu.stTable.CntnsPst(i, 1).ptY = (-4 - 4 * i) * RatH + iAcadMdsMvY
             Next
         End If
-        Hairetsu.stTable.BtmSumPst(0).ptX = 5 * DMY
-        Hairetsu.stTable.BtmSumPst(0).ptY = (-4 * iAllRows + 0.4) * MMM + iAcadMdsMvY
-        Hairetsu.stTable.BtmSumPst(1).ptX = 35 * DMY
-        Hairetsu.stTable.BtmSumPst(1).ptY = (-4 * iAllRows + 0.4) * MMM + iAcadMdsMvY
+        Hairetsu.stTable.BtmSumPst(0).ptX = 5 * RatW
+        Hairetsu.stTable.BtmSumPst(0).ptY = (-4 * iAllRows + 0.4) * RatH + iAcadMdsMvY
+        Hairetsu.stTable.BtmSumPst(1).ptX = 35 * RatW
+        Hairetsu.stTable.BtmSumPst(1).ptY = (-4 * iAllRows + 0.4) * RatH + iAcadMdsMvY
 
     End Sub
 End Module
