@@ -67,23 +67,23 @@ Public Class Form1
     ''' and the text. Example: ch 10 20 1 0 "A B gives "10", "20", "1", "0", "A B". The text may
     ''' hold spaces because the last part runs to the end of the line.
     ''' </summary>
-    Public Function StrngSep(sLayerScale As String) As String()
+    Public Function StrngSep(sTxtLine As String) As String()
         Dim i As Integer
         Dim isprt(4) As Integer
-        Dim sLayer(4) As String
+        Dim sTxtPrt(4) As String
         i = 0
-        isprt(i) = sLayerScale.IndexOf(" ", 2)
+        isprt(i) = sTxtLine.IndexOf(" ", 2)
         For i = 1 To 4
-            isprt(i) = sLayerScale.IndexOf(" ", isprt(i - 1) + 1)
+            isprt(i) = sTxtLine.IndexOf(" ", isprt(i - 1) + 1)
         Next
         For i = 0 To 3
-            sLayer(i) = sLayerScale.Substring(isprt(i) + 1, isprt(i + 1) - isprt(i) - 1)
+            sTxtPrt(i) = sTxtLine.Substring(isprt(i) + 1, isprt(i + 1) - isprt(i) - 1)
         Next
         i = 4
         ' +2 skips both the separating space and the double quote that opens the text. This
         ' matches the lines TextOut writes.
-        sLayer(i) = sLayerScale.Substring(isprt(i) + 2)
-        StrngSep = sLayer
+        sTxtPrt(i) = sTxtLine.Substring(isprt(i) + 2)
+        StrngSep = sTxtPrt
     End Function
 
     ''' <summary>
