@@ -221,11 +221,11 @@ Public Class Form1
         Dim iCngScale(15) As Double
         Dim iPsnPrt(9) As Integer
         Dim sTxtDPrt(9) As String
-        Dim sCeiBPrt(4) As String
+        Dim sMdsPrt(4) As String
         Dim sTrg(4) As String
         Dim sBngPrt(4) As String
         Dim sCeieG(4) As String
-        Dim sCeiEB(4) As String
+        Dim sMenPrt(4) As String
         Dim sTxtHPrt(9) As String
 
         ' Encoding.Default is the system ANSI code page on .NET Framework; TextOut writes with the
@@ -483,18 +483,18 @@ Public Class Form1
                                     If Not m = k Then
                                         t = 0
                                         For Each s1 In StrngSep(sDimArrayBk(m))
-                                            sCeiEB(t) = s1
+                                            sMenPrt(t) = s1
                                             t = t + 1
                                         Next
                                         ' The area is any other numeric text on exactly the same y
                                         ' string as the chosen "合計", to its right and within
                                         ' 100·RatW/iScale; the last such text in file order wins.
                                         ' A unit or other non-numeric text there is passed over.
-                                        If sCeieG(1) = sCeiEB(1) And Math.Abs(sCeieG(0) - sCeiEB(0)) < 100 * RatW / Hairetsu.iScale And
-                                           sCeiEB(0) - sCeieG(0) > 0 And IsNumeric(sCeiEB(4)) Then
-                                            Hairetsu.stShukei(iContentCount).Menseki = sCeiEB(4)
-                                            Hairetsu.stShukei(iContentCount).pstnX = sCeiEB(0)
-                                            Hairetsu.stShukei(iContentCount).pstnY = sCeiEB(1)
+                                        If sCeieG(1) = sMenPrt(1) And Math.Abs(sCeieG(0) - sMenPrt(0)) < 100 * RatW / Hairetsu.iScale And
+                                           sMenPrt(0) - sCeieG(0) > 0 And IsNumeric(sMenPrt(4)) Then
+                                            Hairetsu.stShukei(iContentCount).Menseki = sMenPrt(4)
+                                            Hairetsu.stShukei(iContentCount).pstnX = sMenPrt(0)
+                                            Hairetsu.stShukei(iContentCount).pstnY = sMenPrt(1)
                                         End If
                                     End If
                                 Next
@@ -508,16 +508,16 @@ Public Class Form1
                     For k = 0 To iCntr
                         t = 0
                         For Each s1 In StrngSep(sDimArrayBk(k))
-                            sCeiBPrt(t) = s1
+                            sMdsPrt(t) = s1
                             t = t + 1
                         Next
-                        If (Math.Abs((sCeiBPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) < 1.1 And
-                            Math.Abs((sCeiBPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) > 0.9) AndAlso
-                           (sCeiBPrt(1) - sTrg(1) > 0 And
-                            Math.Abs(sTrg(0) - sCeiBPrt(0)) < 26 * RatW / Hairetsu.iScale) AndAlso
-                           (Not Regex.IsMatch(sCeiBPrt(4), "合計") And
-                            Not Regex.IsMatch(sCeiBPrt(4), "＝")) Then
-                            Hairetsu.stShukei(iContentCount).Midash = sCeiBPrt(4)
+                        If (Math.Abs((sMdsPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) < 1.1 And
+                            Math.Abs((sMdsPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) > 0.9) AndAlso
+                           (sMdsPrt(1) - sTrg(1) > 0 And
+                            Math.Abs(sTrg(0) - sMdsPrt(0)) < 26 * RatW / Hairetsu.iScale) AndAlso
+                           (Not Regex.IsMatch(sMdsPrt(4), "合計") And
+                            Not Regex.IsMatch(sMdsPrt(4), "＝")) Then
+                            Hairetsu.stShukei(iContentCount).Midash = sMdsPrt(4)
                         End If
                     Next
                 Else
@@ -537,7 +537,7 @@ Public Class Form1
                                         If Not m = k And Not m = i Then
                                             t = 0
                                             For Each s1 In StrngSep(sDimArrayBk(m))
-                                                sCeiEB(t) = s1
+                                                sMenPrt(t) = s1
                                                 t = t + 1
                                             Next
                                             ' The area must lie on exactly the "＝" text's y
@@ -547,17 +547,17 @@ Public Class Form1
                                             ' such as "3" or "3.0" is skipped, while "0" or "10"
                                             ' is kept. A non-numeric text that passes the position
                                             ' tests, such as a unit, is passed over.
-                                            If (sCeieG(1) = sCeiEB(1) And sCeiEB(0) - sTrg(0) > 0) AndAlso
-                                               (Math.Abs(sTrg(0) - sCeiEB(0)) < 80 * RatW / Hairetsu.iScale And
-                                               sCeiEB(0) - sCeieG(0) > 0) AndAlso IsNumeric(sCeiEB(4)) AndAlso
-                                               (sCeiEB(4) <> 1 And sCeiEB(4) <> 2 And
-                                               sCeiEB(4) <> 3 And sCeiEB(4) <> 4 And
-                                               sCeiEB(4) <> 5 And sCeiEB(4) <> 6 And
-                                               sCeiEB(4) <> 7 And sCeiEB(4) <> 8 And
-                                               sCeiEB(4) <> 9) Then
-                                                Hairetsu.stShukei(iContentCount).Menseki = sCeiEB(4)
-                                                Hairetsu.stShukei(iContentCount).pstnX = sCeiEB(0)
-                                                Hairetsu.stShukei(iContentCount).pstnY = sCeiEB(1)
+                                            If (sCeieG(1) = sMenPrt(1) And sMenPrt(0) - sTrg(0) > 0) AndAlso
+                                               (Math.Abs(sTrg(0) - sMenPrt(0)) < 80 * RatW / Hairetsu.iScale And
+                                               sMenPrt(0) - sCeieG(0) > 0) AndAlso IsNumeric(sMenPrt(4)) AndAlso
+                                               (sMenPrt(4) <> 1 And sMenPrt(4) <> 2 And
+                                               sMenPrt(4) <> 3 And sMenPrt(4) <> 4 And
+                                               sMenPrt(4) <> 5 And sMenPrt(4) <> 6 And
+                                               sMenPrt(4) <> 7 And sMenPrt(4) <> 8 And
+                                               sMenPrt(4) <> 9) Then
+                                                Hairetsu.stShukei(iContentCount).Menseki = sMenPrt(4)
+                                                Hairetsu.stShukei(iContentCount).pstnX = sMenPrt(0)
+                                                Hairetsu.stShukei(iContentCount).pstnY = sMenPrt(1)
                                             End If
                                         End If
                                     Next
@@ -567,16 +567,16 @@ Public Class Form1
                                         If Not m = k And Not m = i Then
                                             t = 0
                                             For Each s1 In StrngSep(sDimArrayBk(m))
-                                                sCeiBPrt(t) = s1
+                                                sMdsPrt(t) = s1
                                                 t = t + 1
                                             Next
-                                            If (Math.Abs((sCeiBPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) < 1.1 And
-                                                Math.Abs((sCeiBPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) > 0.9) AndAlso
-                                               (sCeiBPrt(1) - sTrg(1) > 0 And
-                                                Math.Abs(sTrg(0) - sCeiBPrt(0)) < 26 * RatW / Hairetsu.iScale) AndAlso
-                                               (Not Regex.IsMatch(sCeiBPrt(4), "合計") And
-                                                Not Regex.IsMatch(sCeiBPrt(4), "＝")) Then
-                                                Hairetsu.stShukei(iContentCount).Midash = sCeiBPrt(4)
+                                            If (Math.Abs((sMdsPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) < 1.1 And
+                                                Math.Abs((sMdsPrt(1) - sTrg(1)) / (Hairetsu.siPtch / Hairetsu.iScale)) > 0.9) AndAlso
+                                               (sMdsPrt(1) - sTrg(1) > 0 And
+                                                Math.Abs(sTrg(0) - sMdsPrt(0)) < 26 * RatW / Hairetsu.iScale) AndAlso
+                                               (Not Regex.IsMatch(sMdsPrt(4), "合計") And
+                                                Not Regex.IsMatch(sMdsPrt(4), "＝")) Then
+                                                Hairetsu.stShukei(iContentCount).Midash = sMdsPrt(4)
                                             End If
                                         End If
                                     Next
