@@ -8,13 +8,13 @@ Partial Public Class ExcelWork
     Property TopCellName As String
 
 
-    Sub Boudary(ByVal T As Integer)
+    Sub Boundary(ByVal T As Integer)
         ' Holds T+1 entries (0 to T); earlier values are lost.
         ReDim sArrayR(T)
     End Sub
 
     Sub MakesArrayR(ByVal str As String, ByVal i As Integer)
-        ' Needs Boudary called first, with i from 0 to T.
+        ' Needs Boundary called first, with i from 0 to T.
         sArrayR(i) = str
     End Sub
 

@@ -218,7 +218,7 @@ Partial Public Class Form1
                         ' This is the last index, including the new record. Every line from 0 up
                         ' to it is passed together with its index.
                         Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                        MyClass1.Boudary(iEnd)
+                        MyClass1.Boundary(iEnd)
 
                         For i = 0 To iEnd
                             MyClass1.MakesArrayR(sArrayD2(i), i
@@ -247,7 +247,7 @@ Partial Public Class Form1
                                 MyClass1.TopCellName = sTopCell
 
                                 Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                                MyClass1.Boudary(iEnd)
+                                MyClass1.Boundary(iEnd)
 
                                 For i = 0 To iEnd
                                     MyClass1.MakesArrayR(sArrayD2(i), i)
@@ -271,7 +271,7 @@ Partial Public Class Form1
                                 MyClass1.iRow = iRepeat
 
                                 Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                                MyClass1.Boudary(iEnd)
+                                MyClass1.Boundary(iEnd)
 
                                 For i = 0 To iEnd
                                     MyClass1.MakesArrayR(sArrayD2(i), i)
@@ -295,7 +295,7 @@ Partial Public Class Form1
                                         MyClass1.TopCellName = sTopCell
 
                                         Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                                        MyClass1.Boudary(iEnd)
+                                        MyClass1.Boundary(iEnd)
 
                                         For i = 0 To iEnd
                                             MyClass1.MakesArrayR(sArrayD2(i), i)
@@ -387,7 +387,7 @@ Partial Public Class Form1
                             MyClass1.iRow = iRepeat
 
                             Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                            MyClass1.Boudary(iEnd)
+                            MyClass1.Boundary(iEnd)
 
                             For i = 0 To iEnd
                                 MyClass1.MakesArrayR(sArrayD2(i), i
@@ -413,7 +413,7 @@ Partial Public Class Form1
                                     MyClass1.TopCellName = sTopCell
 
                                     Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                                    MyClass1.Boudary(iEnd)
+                                    MyClass1.Boundary(iEnd)
 
                                     For i = 0 To iEnd
                                         MyClass1.MakesArrayR(sArrayD2(i), i
@@ -436,7 +436,7 @@ Partial Public Class Form1
                                     MyClass1.iRow = iRepeat
 
                                     Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                                    MyClass1.Boudary(iEnd)
+                                    MyClass1.Boundary(iEnd)
 
                                     For i = 0 To iEnd
                                         MyClass1.MakesArrayR(sArrayD2(i), i
@@ -462,7 +462,7 @@ Partial Public Class Form1
                                             MyClass1.TopCellName = sTopCell
 
                                             Dim iEnd As Integer = iReadNum + 6  '配列の末端番号
-                                            MyClass1.Boudary(iEnd)
+                                            MyClass1.Boundary(iEnd)
 
                                             For i = 0 To iEnd
                                                 MyClass1.MakesArrayR(sArrayD2(i), i
