@@ -29,8 +29,8 @@ Partial Public Class ExcelWork
         Dim sNum As String
         Dim sWidth As String
         Dim sHeight As String
-        Dim sHenAutaniwa As String
-        Dim sLongAutaniwa As String
+        Dim sHeightText As String
+        Dim sHeightCalc As String
         Dim sFunc As String
         Dim sMenseki As String
         Dim sMenseki1 As Double
@@ -475,7 +475,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0").ToString
                     ElseIf iDecimal = 1 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 10 - 0.0000001) / 10
@@ -484,7 +484,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.0").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.0").ToString
                     ElseIf iDecimal = 2 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 100 - 0.0000001) / 100
@@ -493,7 +493,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.00").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.00").ToString
                     ElseIf iDecimal = 3 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -502,7 +502,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.000").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.000").ToString
                     ElseIf iDecimal = 4 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -511,7 +511,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.000").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.000").ToString
                     ElseIf iDecimal = 5 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -520,7 +520,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.000").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.000").ToString
                     ElseIf iDecimal = 6 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -529,7 +529,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.000").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.000").ToString
                     Else
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -538,13 +538,13 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sHenAutaniwa = Format(Val(sHeight), "#,##0.000").ToString
+                        sHeightText = Format(Val(sHeight), "#,##0.000").ToString
                     End If
 
                 End If
 
-                ' The height slot is read again for the same reason. sHenAutaniwa is for display
-                ' and sLongAutaniwa is for arithmetic. Both are used only by split rows and keep
+                ' The height slot is read again for the same reason. sHeightText is for display
+                ' and sHeightCalc is for arithmetic. Both are used only by split rows and keep
                 ' their earlier values on rows whose height is "/2".
                 sHeight = sArrayR(3 + iR * 6)
                 If Not sHeight = "/2" Then
@@ -556,7 +556,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0").ToString
                     ElseIf iDecimal = 1 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 10 - 0.0000001) / 10
@@ -565,7 +565,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.0").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.0").ToString
                     ElseIf iDecimal = 2 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 100 - 0.0000001) / 100
@@ -574,7 +574,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.00").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.00").ToString
                     ElseIf iDecimal = 3 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -583,7 +583,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.000").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.000").ToString
                     ElseIf iDecimal = 4 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -592,7 +592,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.000").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.000").ToString
                     ElseIf iDecimal = 5 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -601,7 +601,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.000").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.000").ToString
                     ElseIf iDecimal = 6 Then
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -610,7 +610,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.000").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.000").ToString
                     Else
                         If iRound = 2 Then
                             sHeight = Math.Ceiling(Val(sHeight) / 1000 * 1000 - 0.0000001) / 1000
@@ -619,7 +619,7 @@ Partial Public Class ExcelWork
                         Else
                             sHeight = Val(sHeight) / 1000
                         End If
-                        sLongAutaniwa = Format(Val(sHeight), "###0.000").ToString
+                        sHeightCalc = Format(Val(sHeight), "###0.000").ToString
                     End If
 
                 End If
@@ -870,14 +870,14 @@ Partial Public Class ExcelWork
                     ' The last two characters set the second triangle the same way: "1B" is
                     ' positive, "2B" is negative, and "3B" is a double negation.
                     If (Right(sFunc, 2) = "1B") Then
-                        .Cells(2 + iR + 1 + sV + RowS, 4 + FeetStart).value = Ab & " × " & sHenAutaniwa & " / 2 ＝"
-                        sMenseki3 = Val(sLeft) * Val(sLongAutaniwa) / 2
+                        .Cells(2 + iR + 1 + sV + RowS, 4 + FeetStart).value = Ab & " × " & sHeightText & " / 2 ＝"
+                        sMenseki3 = Val(sLeft) * Val(sHeightCalc) / 2
                     ElseIf (Right(sFunc, 2) = "2B") Then
-                        .Cells(2 + iR + 1 + sV + RowS, 4 + FeetStart).value = Ab & " × " & sHenAutaniwa & " / 2 × -1 ＝"
-                        sMenseki3 = Val(sLeft) * Val(sLongAutaniwa) / 2 * -1
+                        .Cells(2 + iR + 1 + sV + RowS, 4 + FeetStart).value = Ab & " × " & sHeightText & " / 2 × -1 ＝"
+                        sMenseki3 = Val(sLeft) * Val(sHeightCalc) / 2 * -1
                     ElseIf (Right(sFunc, 2) = "3B") Then
-                        .Cells(2 + iR + 1 + sV + RowS, 4 + FeetStart).value = Ab & " × " & sHenAutaniwa & " / 2 × -1 × -1 ＝"
-                        sMenseki3 = Val(sLeft) * Val(sLongAutaniwa) / 2
+                        .Cells(2 + iR + 1 + sV + RowS, 4 + FeetStart).value = Ab & " × " & sHeightText & " / 2 × -1 × -1 ＝"
+                        sMenseki3 = Val(sLeft) * Val(sHeightCalc) / 2
                     End If
 
                     If iDecimal = 0 Then
