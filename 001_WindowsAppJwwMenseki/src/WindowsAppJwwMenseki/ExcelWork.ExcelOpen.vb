@@ -72,7 +72,6 @@ Partial Public Class ExcelWork
             ' Everything after the letter is the row. It is converted to Integer, so it must be
             ' digits only.
             idX = Right(TopCellNameExcel, TopRowName - 1)
-            Flg = 1
         ElseIf Char.IsLetter(CheckTopCellName3) = True Then
             TopRowName = Len(TopCellNameExcel)
             left1 = Left(CheckTopCellName, 1)
@@ -85,7 +84,6 @@ Partial Public Class ExcelWork
             idA = left21 + n
             ' Everything after the two letters is the row and must be digits only.
             idX = Right(TopCellNameExcel, TopRowName - 2)
-            Flg = 1
         End If
 
 
@@ -105,10 +103,8 @@ Partial Public Class ExcelWork
         ' y1 is the offset of the last data row from the first one. With iRow = 4 (five records)
         ' and one paired record, y1 = 5, giving six data rows.
         y1 = (iRow + y)
-        ' Flg was set to 1 by the cell-name parsing. It is cleared here so that only a matching
-        ' sheet below can set it to 3. That value decides whether a new sheet is added and which
-        ' objects are released at the end.
-        Flg = 0
+        ' Flg stays 0 unless a matching sheet below sets it to 3. That value decides whether a new
+        ' sheet is added and which objects are released at the end.
         ' Sheet names are unique within a workbook, so this body runs for at most one sheet and
         ' idA and idX are decremented at most once.
         For Each xlsSheetItem As Excel.Worksheet In xlsSheets
