@@ -60,20 +60,20 @@ Partial Public Class ExcelWork
         ' letter as the second character selects the two-letter branch. Letters are matched
         ' without regard to case, so "b3" and "B3" are read the same.
         Dim CheckTopCellName = Left(TopCellNameExcel, 2)
-        Dim CheckTopCellName3 = Right(CheckTopCellName, 1)
-        Dim TopRowName As String
+        Dim CheckSecondChar = Right(CheckTopCellName, 1)
+        Dim TopCellNameLen As String
 
-        If Char.IsLetter(CheckTopCellName3) = False Then
-            TopRowName = Len(TopCellNameExcel)
+        If Char.IsLetter(CheckSecondChar) = False Then
+            TopCellNameLen = Len(TopCellNameExcel)
             left1 = Left(CheckTopCellName, 1)
             ' InStr gives the 1-based alphabet position, which equals the Excel column index for a
             ' single letter. "B3" gives idA 2 and idX 3.
             idA = InStr(1, az, left1, vbTextCompare)
             ' Everything after the letter is the row. It is converted to Integer, so it must be
             ' digits only.
-            idX = Right(TopCellNameExcel, TopRowName - 1)
-        ElseIf Char.IsLetter(CheckTopCellName3) = True Then
-            TopRowName = Len(TopCellNameExcel)
+            idX = Right(TopCellNameExcel, TopCellNameLen - 1)
+        ElseIf Char.IsLetter(CheckSecondChar) = True Then
+            TopCellNameLen = Len(TopCellNameExcel)
             left1 = Left(CheckTopCellName, 1)
             left2 = Right(CheckTopCellName, 1)
             left21 = InStr(1, az, left1, vbTextCompare)
@@ -83,7 +83,7 @@ Partial Public Class ExcelWork
             n = InStr(1, az, left2, vbTextCompare)
             idA = left21 + n
             ' Everything after the two letters is the row and must be digits only.
-            idX = Right(TopCellNameExcel, TopRowName - 2)
+            idX = Right(TopCellNameExcel, TopCellNameLen - 2)
         End If
 
 
