@@ -18,7 +18,7 @@ Partial Public Class ExcelWork
         Dim xlWorkBooks As Excel.Workbooks = Nothing
         Dim xlWorkSheets As Excel.Sheets = Nothing
         Dim xlWorkRange As Excel.Range = Nothing
-        Dim M12 As String
+        Dim PairCnt As String
         Dim FeetStart As Integer
         Dim sLeft As String
         Dim sLeft2 As String
@@ -55,24 +55,24 @@ Partial Public Class ExcelWork
 
         xlWorkRange = xlWorkSheet1.Cells
 
-        M12 = 0
+        PairCnt = 0
         With xlWorkRange
             '基準線位置
             FeetStart = 0
             '開始行の密度取得
             For iR = 0 To iRow
-                ' M12 counts rows whose code starts with "/". Each one takes two sheet rows, so
+                ' PairCnt counts rows whose code starts with "/". Each one takes two sheet rows, so
                 ' the sheet layout below depends on this count matching the split rows the loop
                 ' writes.
                 If (Left((sArrayR(4 + iR * 6)), 1) = "/") Then
-                    M12 = M12 + 1
+                    PairCnt = PairCnt + 1
                 End If
             Next
 
             ' StartRow + 3 is the total row. For example, iRow = 2 (three rows) with one split row
             ' gives StartRow = 3, data rows 2–5 and the total on row 6. The data rows run from 2
             ' to StartRow + 2.
-            StartRow = iRow + M12
+            StartRow = iRow + PairCnt
             ' FeetStart shifts every column, and RowS (set from it) shifts every row. Both are 0,
             ' so the header starts at A1.
             RowS = FeetStart

@@ -87,22 +87,22 @@ Partial Public Class ExcelWork
         End If
 
 
-        ' y counts records whose entry 4 starts with "/". Each of those is written on two sheet
-        ' rows, so the frame needs one extra row per such record. y is a String, but VB's implicit
-        ' conversion makes y + 1 a numeric add.
-        Dim y As String = 0
+        ' PairCnt counts records whose entry 4 starts with "/". Each of those is written on two
+        ' sheet rows, so the frame needs one extra row per such record. PairCnt is a String, but
+        ' VB's implicit conversion makes PairCnt + 1 a numeric add.
+        Dim PairCnt As String = 0
         Dim j As Integer
         ' This loop must use the same bounds as the writing loop: records 0 to iRow inclusive, so
         ' iRow is the last index, not a count.
         For j = 0 To (iRow) '1(0)行目から
             If Left(sArrayR(4 + (j * 6)), 1) = "/" Then
-                y = y + 1
+                PairCnt = PairCnt + 1
             End If
         Next
         Dim y1 As Integer
         ' y1 is the offset of the last data row from the first one. With iRow = 4 (five records)
         ' and one paired record, y1 = 5, giving six data rows.
-        y1 = (iRow + y)
+        y1 = (iRow + PairCnt)
         ' Flg stays 0 unless a matching sheet below sets it to 3. That value decides whether a new
         ' sheet is added and which objects are released at the end.
         ' Sheet names are unique within a workbook, so this body runs for at most one sheet and
@@ -1087,7 +1087,7 @@ Partial Public Class ExcelWork
                             End If
                             .Cells(2 + i + g1 + 1 + idX, 5 + idA).value = dquery1 'A6
                             ' This moves every later record down one row to make room for the B
-                            ' row. The frame sized from y already includes that row, so borders
+                            ' row. The frame sized from PairCnt already includes that row, so borders
                             ' and formats stay aligned.
                             g1 = g1 + 1
                         Else
