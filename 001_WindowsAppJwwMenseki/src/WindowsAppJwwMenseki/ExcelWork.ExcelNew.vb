@@ -24,7 +24,7 @@ Partial Public Class ExcelWork
         Dim sLeft2 As String
         Dim sLeft3 As String
         Dim iR As Integer = 0
-        Dim Aa As String
+        Dim StartNo As String
         Dim Ab As String
         Dim sNum As String
         Dim sWidth As String
@@ -138,12 +138,12 @@ Partial Public Class ExcelWork
                 sMenseki = sArrayR(5 + iR * 6)
                 If iR = 0 Then
                     If (Left(sFunc, 1) = "/") Then
-                        ' Aa is set only on the first row and then reused. The first row number is
+                        ' StartNo is set only on the first row and then reused. The first row number is
                         ' sArrayR(0) − 1, or sArrayR(0) − 2 when that row is a split row. Every
-                        ' row is then numbered Aa + iR + sV.
-                        Aa = sArrayR(0) - 2
+                        ' row is then numbered StartNo + iR + sV.
+                        StartNo = sArrayR(0) - 2
                     Else
-                        Aa = sArrayR(0) - 1
+                        StartNo = sArrayR(0) - 1
                     End If
                 End If
 
@@ -627,7 +627,7 @@ Partial Public Class ExcelWork
                 ' Triangle row: area = base × width / 2. A code of "-1" in slot 4 makes the area
                 ' negative, so it is deducted. The formula text shows the same sign.
                 If (sHeight = "/2") Then
-                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(Aa) + iR + sV
+                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(StartNo) + iR + sV
 
                     If Not sArrayR(1 + iR * 6) = "" Then
                         ' Columns 2 and 3 receive the unrounded metre values straight from the
@@ -736,7 +736,7 @@ Partial Public Class ExcelWork
 
 
                 ElseIf (Not sNum = 0 And Not sWidth = 0 And sHeight = 0) Then
-                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(Aa) + iR + sV
+                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(StartNo) + iR + sV
 
                     If Not sArrayR(1 + iR * 6) = "" Then
                         .Cells(2 + iR + sV + RowS, 2 + FeetStart).value = CDbl(sArrayR(1 + iR * 6)) / 1000
@@ -831,8 +831,8 @@ Partial Public Class ExcelWork
                     .Cells(2 + iR + sV + RowS, 5 + FeetStart).value = sFunc
 
                 ElseIf (Left(sFunc, 1) = "/") Then
-                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(Aa) + iR + sV
-                    .Cells(2 + iR + 1 + sV + RowS, 1 + FeetStart).value = CDbl(Aa) + iR + 1 + sV
+                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(StartNo) + iR + sV
+                    .Cells(2 + iR + 1 + sV + RowS, 1 + FeetStart).value = CDbl(StartNo) + iR + 1 + sV
 
                     If Not sArrayR(1 + iR * 6) = "" Then
                         .Cells(2 + iR + sV + RowS, 2 + FeetStart).value = CDbl(sArrayR(1 + iR * 6)) / 1000
@@ -1112,7 +1112,7 @@ Partial Public Class ExcelWork
                     End If
                     ' The row number is set here as well, so the fallback rows keep the same
                     ' numbering as the shaped rows.
-                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(Aa) + iR + sV
+                    .Cells(2 + iR + sV + RowS, 1 + FeetStart).value = CDbl(StartNo) + iR + sV
                     .Cells(2 + iR + sV + RowS, 2 + FeetStart).value = ""
                     .Cells(2 + iR + sV + RowS, 3 + FeetStart).value = ""
                     .Cells(2 + iR + sV + RowS, 4 + FeetStart).value = ""

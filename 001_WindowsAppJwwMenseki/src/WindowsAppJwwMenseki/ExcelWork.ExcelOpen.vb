@@ -22,9 +22,9 @@ Partial Public Class ExcelWork
         ' TopCellName below.
         Dim idA As Integer
         Dim idX As Integer
-        ' [cstr] is bracketed because CStr is a VB keyword. Several of these Strings hold numbers
-        ' that VB converts implicitly in arithmetic and comparisons.
-        Dim [cstr], left1, left2, left21, right1, right2, right21, right3 As String
+        ' Several of these Strings hold numbers that VB converts implicitly in arithmetic and
+        ' comparisons.
+        Dim StartNo, left1, left2, left21, right1, right2, right21, right3 As String
         Dim aquery, bquery, cquery, dquery, equery As String
         Dim dArea, dAreaA, dAreaB As Double
         Dim Flg As Integer = 0
@@ -189,9 +189,9 @@ Partial Public Class ExcelWork
                                 ' subtracts the number of rows that record occupies: two for a
                                 ' pair, one otherwise. For example, sArrayR(0) = "3" on a pair
                                 ' numbers its two rows 1 and 2.
-                                [cstr] = sArrayR(0) - 2
+                                StartNo = sArrayR(0) - 2
                             Else
-                                [cstr] = sArrayR(0) - 1
+                                StartNo = sArrayR(0) - 1
                             End If
                         End If
                         ' Lengths are divided by 1000 to give the metres named in the headers,
@@ -681,10 +681,10 @@ Partial Public Class ExcelWork
                         End If
                         '--------------------------------
                         If aquery = "/2" Then '書式
-                            ' [cstr] is a String, but when the other operand is numeric VB's +
+                            ' StartNo is a String, but when the other operand is numeric VB's +
                             ' adds numbers, so "1" + 0 + 0 writes 1. Row 2 + i + g1 + idX is this
                             ' record's row below the header, moved down by any earlier pairs.
-                            .Cells(2 + i + g1 + idX, 1 + idA).value = [cstr] + i + g1 'A5
+                            .Cells(2 + i + g1 + idX, 1 + idA).value = StartNo + i + g1 'A5
                             If sArrayR(1 + i * 6) <> "" Then
                                 ' Columns 2 and 3 receive the raw entry converted to metres,
                                 ' without the chosen rounding. The formula and area columns use
@@ -795,7 +795,7 @@ Partial Public Class ExcelWork
                             ' separator.
                             .Cells(2 + i + g1 + idX, 5 + idA).value = cstr1 'A5
                         ElseIf dquery <> 0 And equery <> 0 And aquery = 0 Then
-                            .Cells(2 + i + g1 + idX, 1 + idA).value = [cstr] + i + g1 'A5
+                            .Cells(2 + i + g1 + idX, 1 + idA).value = StartNo + i + g1 'A5
                             If sArrayR(1 + i * 6) <> "" Then
                                 .Cells(2 + i + g1 + idX, 2 + idA).value = sArrayR(1 + i * 6) / 1000  'A5
                             End If
@@ -888,10 +888,10 @@ Partial Public Class ExcelWork
                             .Cells(2 + i + g1 + idX, 5 + idA).value = cstr1 'A5
                         ElseIf Left(bquery, 1) = ("/") Then '書式
                             '計算式が//と連続式の処理
-                            .Cells(2 + i + g1 + idX, 1 + idA).value = [cstr] + i + g1 'A5
+                            .Cells(2 + i + g1 + idX, 1 + idA).value = StartNo + i + g1 'A5
                             ' A pair uses two rows: the A triangle on this row and the B triangle
                             ' on the next, each with its own number.
-                            .Cells(2 + i + g1 + 1 + idX, 1 + idA).value = [cstr] + i + 1 + g1 'A6
+                            .Cells(2 + i + g1 + 1 + idX, 1 + idA).value = StartNo + i + 1 + g1 'A6
                             '~~~~~~~~~~~~~~~
                             If sArrayR(1 + i * 6) <> "" Then
                                 .Cells(2 + i + g1 + idX, 2 + idA).value = sArrayR(1 + i * 6) / 1000 'A5
@@ -1171,7 +1171,7 @@ Partial Public Class ExcelWork
                                 cstr1 = Format(Val(cstr1), "#,##0.000000").ToString
                             End If
                             '---------------------------------
-                            .Cells(2 + i + g1 + idX, 1 + idA).value = [cstr] + i + g1 'A5
+                            .Cells(2 + i + g1 + idX, 1 + idA).value = StartNo + i + g1 'A5
                             ' This record has no lengths or formula, so columns 2 to 4 are cleared
                             ' and only the number and area are filled.
                             .Cells(2 + i + g1 + idX, 2 + idA).value = "" 'A5
@@ -1276,9 +1276,9 @@ Partial Public Class ExcelWork
                         If Left(bquery, 1) = ("/") Then
                             ' The first record sets the numbering start, as in the existing-sheet
                             ' path: subtract two for a pair and one otherwise.
-                            [cstr] = sArrayR(0) - 2
+                            StartNo = sArrayR(0) - 2
                         Else
-                            [cstr] = sArrayR(0) - 1
+                            StartNo = sArrayR(0) - 1
                         End If
                     End If
                     ' Base in metres, cut to the chosen decimals, for the display copy with
@@ -1750,8 +1750,8 @@ Partial Public Class ExcelWork
                     End If
                     '--------------------------------
                     If aquery = "/2" Then '書式
-                        ' Triangle row, numbered from [cstr] plus the rows used so far.
-                        .Cells(2 + i + g + idX, 1 + idA).value = [cstr] + i + g 'A5
+                        ' Triangle row, numbered from StartNo plus the rows used so far.
+                        .Cells(2 + i + g + idX, 1 + idA).value = StartNo + i + g 'A5
                         If sArrayR(1 + i * 6) <> "" Then
                             .Cells(2 + i + g + idX, 2 + idA).value = sArrayR(1 + i * 6) / 1000  'A5
                         End If
@@ -1847,7 +1847,7 @@ Partial Public Class ExcelWork
                         End If
                         .Cells(2 + i + g + idX, 5 + idA).value = cstr1 'A5
                     ElseIf dquery <> 0 And equery <> 0 And aquery = 0 Then
-                        .Cells(2 + i + g + idX, 1 + idA).value = [cstr] + i + g 'A5
+                        .Cells(2 + i + g + idX, 1 + idA).value = StartNo + i + g 'A5
                         If sArrayR(1 + i * 6) <> "" Then
                             .Cells(2 + i + g + idX, 2 + idA).value = sArrayR(1 + i * 6) / 1000  'A5
                         End If
@@ -1938,10 +1938,10 @@ Partial Public Class ExcelWork
                         .Cells(2 + i + g + idX, 5 + idA).value = cstr1 'A5
                     ElseIf Left(bquery, 1) = ("/") Then '書式
                         '計算式が//と連続式の処理
-                        .Cells(2 + i + g + idX, 1 + idA).value = [cstr] + i + g 'A5
+                        .Cells(2 + i + g + idX, 1 + idA).value = StartNo + i + g 'A5
                         ' The second row of the pair holds the B triangle and carries the next
                         ' number.
-                        .Cells(2 + i + g + 1 + idX, 1 + idA).value = [cstr] + i + 1 + g 'A6
+                        .Cells(2 + i + g + 1 + idX, 1 + idA).value = StartNo + i + 1 + g 'A6
                         '~~~~~~~~~~~~~~~
                         If sArrayR(1 + i * 6) <> "" Then
                             .Cells(2 + i + g + idX, 2 + idA).value = sArrayR(1 + i * 6) / 1000 'A5
@@ -2208,7 +2208,7 @@ Partial Public Class ExcelWork
                             cstr1 = Format(Val(cstr1), "#,##0.000000").ToString
                         End If
                         '---------------------------------
-                        .Cells(2 + i + g + idX, 1 + idA).value = [cstr] + i + g 'A5
+                        .Cells(2 + i + g + idX, 1 + idA).value = StartNo + i + g 'A5
                         .Cells(2 + i + g + idX, 2 + idA).value = "" 'A5
                         .Cells(2 + i + g + idX, 3 + idA).value = "" 'A5
                         .Cells(2 + i + g + idX, 4 + idA).value = "" 'A5
