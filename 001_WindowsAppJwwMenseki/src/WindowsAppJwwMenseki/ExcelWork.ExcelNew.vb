@@ -8,7 +8,7 @@ Partial Public Class ExcelWork
     ''' Builds a new workbook in its own Excel instance from sArrayR, which holds six slots per row,
     ''' for iRow + 1 rows. Each row gets a number, the base and height in metres, the formula text
     ''' and the rounded area, and a total row is added at the end. The user is then offered a save
-    ''' dialog, and Excel is closed and quit in every path that reaches L0.
+    ''' dialog, and Excel is closed and quit in every path that reaches CloseExcel.
     ''' </summary>
     Public Sub ExcelNew()
 
@@ -41,7 +41,7 @@ Partial Public Class ExcelWork
 
 
 
-        ' Each call starts a separate Excel instance, which is closed and quit at L0.
+        ' Each call starts a separate Excel instance, which is closed and quit at CloseExcel.
         xlA = New Excel.Application
         xlA.DisplayAlerts = True
 
@@ -1135,9 +1135,9 @@ Partial Public Class ExcelWork
         System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkRange)
         System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkSheet1)
         System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkSheets)
-        ' From here on, any error jumps to L0, so the workbook is still closed and Excel still
+        ' From here on, any error jumps to CloseExcel, so the workbook is still closed and Excel still
         ' quit.
-        On Error GoTo L0
+        On Error GoTo CloseExcel
 
 
         ' On OK the workbook is saved to the chosen path. A cancelled dialog is shown once more,
@@ -1151,7 +1151,7 @@ Partial Public Class ExcelWork
             MessageBox.Show("データは保存されませんでした。", "注意")
         End If
 
-L0:
+CloseExcel:
         ' False closes without saving again and without asking, so nothing blocks the Quit below.
         xlWorkBook.Close(False)
         System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkBook)
