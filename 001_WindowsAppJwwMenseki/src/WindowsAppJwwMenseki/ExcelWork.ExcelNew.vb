@@ -14,7 +14,7 @@ Partial Public Class ExcelWork
 
         Dim xlA As Excel.Application = Nothing
         Dim RowS As Integer
-        Dim StartRow As Integer
+        Dim LastRowOfs As Integer
         Dim xlWorkBooks As Excel.Workbooks = Nothing
         Dim xlWorkSheets As Excel.Sheets = Nothing
         Dim xlWorkRange As Excel.Range = Nothing
@@ -69,10 +69,10 @@ Partial Public Class ExcelWork
                 End If
             Next
 
-            ' StartRow + 3 is the total row. For example, iRow = 2 (three rows) with one split row
-            ' gives StartRow = 3, data rows 2–5 and the total on row 6. The data rows run from 2
-            ' to StartRow + 2.
-            StartRow = iRow + PairCnt
+            ' LastRowOfs + 3 is the total row. For example, iRow = 2 (three rows) with one split row
+            ' gives LastRowOfs = 3, data rows 2–5 and the total on row 6. The data rows run from 2
+            ' to LastRowOfs + 2.
+            LastRowOfs = iRow + PairCnt
             ' FeetStart shifts every column, and RowS (set from it) shifts every row. Both are 0,
             ' so the header starts at A1.
             RowS = FeetStart
@@ -84,39 +84,39 @@ Partial Public Class ExcelWork
             .Range(.Cells.Columns(4 + FeetStart), .Cells.Columns(4 + FeetStart)).EntireColumn.ColumnWidth = 30
             .Range(.Cells.Columns(5 + FeetStart), .Cells.Columns(5 + FeetStart)).EntireColumn.ColumnWidth = 12
             '罫線
-            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + StartRow + 1 + 1 + RowS, 5 + FeetStart)).Borders.LineStyle = Excel.XlLineStyle.xlContinuous
+            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + LastRowOfs + 1 + 1 + RowS, 5 + FeetStart)).Borders.LineStyle = Excel.XlLineStyle.xlContinuous
             ' Like the borders on the line above, alignment, indent and shrink-to-fit cover the
-            ' header, the data rows and the total row: rows 1 to StartRow + 3.
-            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + StartRow + 1 + 1 + RowS, 5 + FeetStart)).HorizontalAlignment = Excel.Constants.xlLeft
-            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + StartRow + 1 + 1 + RowS, 5 + FeetStart)).IndentLevel = 1
-            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + StartRow + 1 + 1 + RowS, 5 + FeetStart)).ShrinkToFit = True
+            ' header, the data rows and the total row: rows 1 to LastRowOfs + 3.
+            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + LastRowOfs + 1 + 1 + RowS, 5 + FeetStart)).HorizontalAlignment = Excel.Constants.xlLeft
+            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + LastRowOfs + 1 + 1 + RowS, 5 + FeetStart)).IndentLevel = 1
+            .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + LastRowOfs + 1 + 1 + RowS, 5 + FeetStart)).ShrinkToFit = True
 
             ' Row numbers come from CDbl, so the number column is shown as whole numbers for the
             ' data rows only.
-            .Range(.Cells(2 + RowS, 1 + FeetStart), .Cells(StartRow + 1 + 1 + RowS, 1 + FeetStart)).NumberFormatLocal = "0"
+            .Range(.Cells(2 + RowS, 1 + FeetStart), .Cells(LastRowOfs + 1 + 1 + RowS, 1 + FeetStart)).NumberFormatLocal = "0"
 
             ' The area column, including the total row, is formatted to iDecimal places. Any value
             ' above 6 falls back to six places, the same as the area rounding.
             If iDecimal = 0 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0"
             ElseIf iDecimal = 1 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.0"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.0"
             ElseIf iDecimal = 2 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.00"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.00"
             ElseIf iDecimal = 3 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.000"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.000"
             ElseIf iDecimal = 4 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.0000"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.0000"
             ElseIf iDecimal = 5 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.00000"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.00000"
             ElseIf iDecimal = 6 Then
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.000000"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.000000"
             Else
-                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(StartRow + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.000000"
+                .Range(.Cells(2 + RowS, 5 + FeetStart), .Cells(LastRowOfs + 1 + 2 + RowS, 5 + FeetStart)).NumberFormatLocal = "0.000000"
             End If
 
-            .Range(.Cells(StartRow + 1 + 1 + 1 + RowS, 1 + FeetStart), .Cells(StartRow + 1 + 1 + 1 + RowS, 4 + FeetStart)).Merge()
-            .Range(.Cells(StartRow + 1 + 1 + 1 + RowS, 1 + FeetStart), .Cells(StartRow + 1 + 1 + 1 + RowS, 4 + FeetStart)).UnMerge()
+            .Range(.Cells(LastRowOfs + 1 + 1 + 1 + RowS, 1 + FeetStart), .Cells(LastRowOfs + 1 + 1 + 1 + RowS, 4 + FeetStart)).Merge()
+            .Range(.Cells(LastRowOfs + 1 + 1 + 1 + RowS, 1 + FeetStart), .Cells(LastRowOfs + 1 + 1 + 1 + RowS, 4 + FeetStart)).UnMerge()
             ' The header always sits on row 1 + RowS, and the data rows start one row below it.
             .Range(.Cells(1 + RowS, 1 + FeetStart), .Cells(1 + RowS, 1 + FeetStart)).Value = "番号"
             .Range(.Cells(1 + RowS, 2 + FeetStart), .Cells(1 + RowS, 2 + FeetStart)).Value = "底辺(m)"
@@ -1122,10 +1122,10 @@ Partial Public Class ExcelWork
 
             ' The total row sits directly under the last data row, as long as every row whose code
             ' starts with "/" went through the split branch.
-            .Cells(StartRow + 1 + 1 + 1 + RowS, 1 + FeetStart).value = "合計"
+            .Cells(LastRowOfs + 1 + 1 + 1 + RowS, 1 + FeetStart).value = "合計"
             ' The total cell takes slot 5 of the last row read. The areas written above are not
             ' added up here.
-            .Cells(StartRow + 1 + 1 + 1 + RowS, 5 + FeetStart).value = sMenseki
+            .Cells(LastRowOfs + 1 + 1 + 1 + RowS, 5 + FeetStart).value = sMenseki
 
             ' The message appears once the cells are written, before the save dialog.
             MessageBox.Show("書き出しが完了しました。", "完了通知")
