@@ -1042,8 +1042,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) - 0.0000001)
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) + 0.0000001)
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0").ToString
                     ElseIf iDecimal = 1 Then
@@ -1051,8 +1049,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 10 - 0.0000001) / 10
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 10 + 0.0000001) / 10
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.0").ToString
                     ElseIf iDecimal = 2 Then
@@ -1060,8 +1056,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 100 - 0.0000001) / 100
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 100 + 0.0000001) / 100
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.00").ToString
                     ElseIf iDecimal = 3 Then
@@ -1069,8 +1063,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 1000 - 0.0000001) / 1000
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 1000 + 0.0000001) / 1000
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.000").ToString
                     ElseIf iDecimal = 4 Then
@@ -1078,8 +1070,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 10000 - 0.000001) / 10000
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 10000 + 0.000001) / 10000
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.0000").ToString
                     ElseIf iDecimal = 5 Then
@@ -1087,8 +1077,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 100000 - 0.00001) / 100000
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 100000 + 0.00001) / 100000
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.00000").ToString
                     ElseIf iDecimal = 6 Then
@@ -1096,8 +1084,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 1000000 - 0.0001) / 1000000
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 1000000 + 0.0001) / 1000000
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.000000").ToString
                     Else
@@ -1105,8 +1091,6 @@ Partial Public Class ExcelWork
                             sFunc = Math.Ceiling((sFunc) * 1000000 - 0.0001) / 1000000
                         ElseIf iRound = 3 Then
                             sFunc = Math.Floor((sFunc) * 1000000 + 0.0001) / 1000000
-                        Else
-                            sFunc = CStr(sFunc)
                         End If
                         sFunc = Format(Val(sFunc), "#,##0.000000").ToString
                     End If
