@@ -34,10 +34,6 @@ Partial Public Class Form1
         Dim dYp As Double
         Dim ptXadd As Double = 0
         Dim ptYadd As Double = 0
-        Dim xogise = New String(9) {}
-        Dim yogise = New String(9) {}
-        Dim iYogise = New Integer(9) {}
-        Dim dYogise = New Double(15) {}
         Dim dVecX As Double
         Dim dVecY As Double
         Dim strTmp
