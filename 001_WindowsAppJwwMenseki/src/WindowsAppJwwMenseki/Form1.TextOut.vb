@@ -1324,7 +1324,7 @@ Partial Public Class Form1
                     i = UBound(Hairetsu.sArrayJ)
                     ' Same circle as in the figure: centre a quarter of the text width right of
                     ' the text start and 0.535 of a text height up, radius 0.6 of a text height.
-                    Hairetsu.sArrayJ(i) = "ci " & ptX1 + ((CStr(sTxtTmp).ToString.Length * siTxtTypeW / iScale) / 4) & " " & ptY1 + ((siTxtTypeH / iScale) / 2 * 1.07) & " " & (siTxtTypeH / iScale * 1.2) / 2
+                    Hairetsu.sArrayJ(i) = "ci " & ptX1 + ((sTxtTmp.Length * siTxtTypeW / iScale) / 4) & " " & ptY1 + ((siTxtTypeH / iScale) / 2 * 1.07) & " " & (siTxtTypeH / iScale * 1.2) / 2
                     ReDim Preserve Hairetsu.sArrayJ(i + 1)
 
                     sTxtTmp = FrstNum + TtlNum + 1
@@ -1341,7 +1341,7 @@ Partial Public Class Form1
                     ReDim Preserve Hairetsu.sArrayJ(i + 1)
 
                     i = UBound(Hairetsu.sArrayJ)
-                    Hairetsu.sArrayJ(i) = "ci " & ptX1 + ((CStr(sTxtTmp).ToString.Length * siTxtTypeW / iScale) / 4) & " " & ptY1 + ((siTxtTypeH / iScale) / 2 * 1.07) & " " & (siTxtTypeH / iScale * 1.2) / 2
+                    Hairetsu.sArrayJ(i) = "ci " & ptX1 + ((sTxtTmp.Length * siTxtTypeW / iScale) / 4) & " " & ptY1 + ((siTxtTypeH / iScale) / 2 * 1.07) & " " & (siTxtTypeH / iScale * 1.2) / 2
                     ReDim Preserve Hairetsu.sArrayJ(i + 1)
 
                 ElseIf bRuikei = True Then
@@ -1359,7 +1359,7 @@ Partial Public Class Form1
                     ReDim Preserve Hairetsu.sArrayJ(i + 1)
 
                     i = UBound(Hairetsu.sArrayJ)
-                    Hairetsu.sArrayJ(i) = "ci " & ptX1 + ((CStr(sTxtTmp).ToString.Length * siTxtTypeW / iScale) / 4) & " " & ptY1 + ((siTxtTypeH / iScale) / 2 * 1.07) & " " & (siTxtTypeH / iScale * 1.2) / 2
+                    Hairetsu.sArrayJ(i) = "ci " & ptX1 + ((sTxtTmp.Length * siTxtTypeW / iScale) / 4) & " " & ptY1 + ((siTxtTypeH / iScale) / 2 * 1.07) & " " & (siTxtTypeH / iScale * 1.2) / 2
                     ReDim Preserve Hairetsu.sArrayJ(i + 1)
 
                 End If
