@@ -2621,7 +2621,6 @@ Partial Public Class Form1
 
                 ' dAreaSum is only formatted here, without the round-up or round-down step, so
                 ' Format's own rounding decides the last printed digit.
-                sTxtTmp = dAreaSum.ToString
                 If iDecimal = 0 Then
                     sTxtTmp = Strings.Format(dAreaSum, "#,##0").ToString
                 ElseIf iDecimal = 1 Then
