@@ -189,7 +189,7 @@ Partial Public Class Form1
                 For k = 0 To UBound(Hairetsu.iLine)
                     ' A rectangle gets labels on its first two sides only, which are the two
                     ' lengths its a × b formula uses.
-                    If Hairetsu.ShpNum = 1 AndAlso k = 2 Then Exit For
+                    If Hairetsu.ShpNum = SHAPE.SIKAKU AndAlso k = 2 Then Exit For
 
                     ptX1 = Hairetsu.iLine(k).stPoint.ptX
                     ptY1 = Hairetsu.iLine(k).stPoint.ptY
@@ -279,7 +279,7 @@ Partial Public Class Form1
             '*******************************************************************************
 
 
-            If ShpNum = 0 Then
+            If ShpNum = SHAPE.SANKAKU Then
                 ' Base and height are computed even when dimensions are off, because the formula
                 ' and the area need them. Only the writing depends on bSunpou.
                 ' p1 is the start of the first line, p2 its end, and p3 the end of the second
@@ -400,7 +400,7 @@ Partial Public Class Form1
                     Hairetsu.sArrayJ(i) = "#"
 
                 End If
-            ElseIf ShpNum = 2 Then
+            ElseIf ShpNum = SHAPE.DAIKEI Then
                 ' p1 to p3 is the diagonal that splits the quadrilateral into two triangles. p2
                 ' and (ptXp, ptYp) are the other two vertices, and p4 and (ptXs, ptYs) are their
                 ' perpendicular feet on that diagonal.
@@ -694,7 +694,7 @@ Partial Public Class Form1
             ReDim Preserve Hairetsu.sArrayJ(i + 1)
 
 
-            If ShpNum = 2 Then
+            If ShpNum = SHAPE.DAIKEI Then
                 If bSitsu = True Then
                     sTxtTmp = sSitsuName
                     ' This centres the name horizontally on dPlace, with dX half its width. dY =
@@ -841,7 +841,7 @@ Partial Public Class Form1
                 For k = 0 To UBound(Hairetsu.stTable.Columns)
                     ' Columns(1) is skipped when no numbers are shown. ShpNum 2 always keeps it,
                     ' because its two triangle rows are always numbered.
-                    If bRuikei = False And k = 1 And ShpNum <> 2 Then
+                    If bRuikei = False And k = 1 And ShpNum <> SHAPE.DAIKEI Then
 
                     Else
                         ptX1 = returnPnt(0) + (Hairetsu.stTable.Columns(k).stPoint.ptX / iScale) + dXogise
@@ -875,7 +875,7 @@ Partial Public Class Form1
                 If iReadNum = -1 Then
                     ' The number heading follows the same rule as Columns(1): it appears only with
                     ' bRuikei or for ShpNum 2.
-                    If Not (bRuikei = False And ShpNum <> 2) Then
+                    If Not (bRuikei = False And ShpNum <> SHAPE.DAIKEI) Then
                         sTxtTmp = "番号"
 
                         If k + 1 < 10 Then
@@ -919,25 +919,25 @@ Partial Public Class Form1
             ' length is kept, so the mode acts on the metre value. Otherwise lengths are first
             ' rounded to whole units, so 3640.4 becomes 3.640.
             If iRound = 2 Or iRound = 3 Then
-                If ShpNum = 0 Then
+                If ShpNum = SHAPE.SANKAKU Then
                     lD1 = dLen1 / 1000
                     lD2 = dLen2 / 1000
-                ElseIf ShpNum = 1 Then
+                ElseIf ShpNum = SHAPE.SIKAKU Then
                     lD1 = dLen1 / 1000
                     lD2 = dLen2 / 1000
-                ElseIf ShpNum = 2 Then
+                ElseIf ShpNum = SHAPE.DAIKEI Then
                     lD1 = dLen1 / 1000
                     lD2 = dLen2 / 1000
                     lD3 = dLen3 / 1000
                 End If
             Else
-                If ShpNum = 0 Then
+                If ShpNum = SHAPE.SANKAKU Then
                     lD1 = Math.Round(dLen1) / 1000
                     lD2 = Math.Round(dLen2) / 1000
-                ElseIf ShpNum = 1 Then
+                ElseIf ShpNum = SHAPE.SIKAKU Then
                     lD1 = Math.Round(dLen1) / 1000
                     lD2 = Math.Round(dLen2) / 1000
-                ElseIf ShpNum = 2 Then
+                ElseIf ShpNum = SHAPE.DAIKEI Then
                     lD1 = Math.Round(dLen1) / 1000
                     lD2 = Math.Round(dLen2) / 1000
                     lD3 = Math.Round(dLen3) / 1000
@@ -1305,7 +1305,7 @@ Partial Public Class Form1
             If bKyuHyou = True Then
                 ' ShpNum 2 fills two numbered rows, at CntnsPst(0, 0) and CntnsPst(1, 0). Other
                 ' shapes get a number only with bRuikei.
-                If ShpNum = 2 Then
+                If ShpNum = SHAPE.DAIKEI Then
 
                     sTxtTmp = FrstNum + TtlNum
 
@@ -1364,7 +1364,7 @@ Partial Public Class Form1
 
                 End If
             End If
-            If ShpNum = 0 Then
+            If ShpNum = SHAPE.SANKAKU Then
                 If bMinus = True Then
                     ' bMinus marks a deducted area. The formula gets '× -1', and the area below is
                     ' negated to match.
@@ -1493,7 +1493,7 @@ Partial Public Class Form1
 
                 End If
 
-            ElseIf ShpNum = 1 Then
+            ElseIf ShpNum = SHAPE.SIKAKU Then
                 If bMinus = True Then
                     ' A rectangle's formula has no halving.
                     sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " × -1 ＝"
@@ -1608,7 +1608,7 @@ Partial Public Class Form1
 
                 End If
 
-            ElseIf ShpNum = 2 Then
+            ElseIf ShpNum = SHAPE.DAIKEI Then
                 If bMinus = True Then
                     ' dAreaL is diagonal × first height / 2, and dAreaR uses the second height.
                     ' Both are formatted without separators, so that strA and strB can be read
@@ -2690,7 +2690,7 @@ Partial Public Class Form1
         End If
         If iReadNum = -1 Then
             If bSitsu = True Then
-                If ShpNum = 2 Then
+                If ShpNum = SHAPE.DAIKEI Then
                     ' sArrayD3(3) is AddOfset plus one Pitch per table row this entry uses. The
                     ' heading entry counts 3, or 5 for ShpNum 2, with a name heading, and 2 or 4
                     ' without one. Later entries count 1, or 3 for an irregular quadrilateral's
@@ -2700,14 +2700,14 @@ Partial Public Class Form1
                     Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 3 / iScale
                 End If
             Else
-                If ShpNum = 2 Then
+                If ShpNum = SHAPE.DAIKEI Then
                     Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 4 / iScale
                 Else
                     Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 2 / iScale
                 End If
             End If
         Else
-            If ShpNum = 2 Then
+            If ShpNum = SHAPE.DAIKEI Then
                 Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 3 / iScale
             Else
                 Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch / iScale
