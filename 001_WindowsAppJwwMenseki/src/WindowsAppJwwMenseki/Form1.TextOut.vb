@@ -45,12 +45,12 @@ Partial Public Class Form1
         Dim lD1 As Double
         Dim lD2 As Double
         Dim lD3 As Double
-        Dim strTmpBangou As String
-        Dim strTmpBangouHead As String
-        Dim strTmpBangouAddd As String
-        Dim strTmpBangou2 As String
-        Dim strTmpBangouHead2 As String
-        Dim strTmpBangouAddd2 As String
+        Dim sLen1 As String
+        Dim sLen2 As String
+        Dim sLen3 As String
+        Dim sVal1 As String
+        Dim sVal2 As String
+        Dim sVal3 As String
         Dim dAreaL As Double
         Dim dAreaR As Double
         Dim ptXq As Double
@@ -953,58 +953,58 @@ Partial Public Class Form1
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 + CDec(0.0000001))
                 End If
-                ' strTmpBangou carries thousands separators and is used for display only. For
+                ' sLen1 carries thousands separators and is used for display only. For
                 ' example, 12345.6 shows as 12,345.600 with iDecimal 3.
-                strTmpBangou = Strings.Format(lD1, "#,##0").ToString
+                sLen1 = Strings.Format(lD1, "#,##0").ToString
             ElseIf iDecimal = 1 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 10 - CDec(0.000001)) / 10
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 10 + CDec(0.000001)) / 10
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.0").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.0").ToString
             ElseIf iDecimal = 2 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 100 - CDec(0.00001)) / 100
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 100 + CDec(0.00001)) / 100
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.00").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.00").ToString
             ElseIf iDecimal = 3 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.000").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.000").ToString
             ElseIf iDecimal = 4 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.000").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.000").ToString
             ElseIf iDecimal = 5 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.000").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.000").ToString
             ElseIf iDecimal = 6 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.000").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.000").ToString
             Else
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou = Strings.Format(lD1, "#,##0.000").ToString
+                sLen1 = Strings.Format(lD1, "#,##0.000").ToString
             End If
             If iDecimal = 0 Then
                 If iRound = 2 Then 'RoundUP切上げ
@@ -1012,56 +1012,56 @@ Partial Public Class Form1
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 + CDec(0.0000001))
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0").ToString
+                sLen2 = Strings.Format(lD2, "#,##0").ToString
             ElseIf iDecimal = 1 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 10 - CDec(0.0000001)) / 10
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 10 + CDec(0.0000001)) / 10
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.0").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.0").ToString
             ElseIf iDecimal = 2 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 100 - CDec(0.0000001)) / 100
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 100 + CDec(0.0000001)) / 100
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.00").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.00").ToString
             ElseIf iDecimal = 3 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.000").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.000").ToString
             ElseIf iDecimal = 4 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.000").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.000").ToString
             ElseIf iDecimal = 5 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.000").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.000").ToString
             ElseIf iDecimal = 6 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.000").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.000").ToString
             Else
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead = Strings.Format(lD2, "#,##0.000").ToString
+                sLen2 = Strings.Format(lD2, "#,##0.000").ToString
             End If
             If iDecimal = 0 Then
                 If iRound = 2 Then 'RoundUP切上げ
@@ -1069,56 +1069,56 @@ Partial Public Class Form1
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 + CDec(0.0000001))
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0").ToString
+                sLen3 = Strings.Format(lD3, "#,##0").ToString
             ElseIf iDecimal = 1 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 10 - CDec(0.0000001)) / 10
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 10 + CDec(0.0000001)) / 10
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.0").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.0").ToString
             ElseIf iDecimal = 2 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 100 - CDec(0.0000001)) / 100
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 100 + CDec(0.0000001)) / 100
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.00").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.00").ToString
             ElseIf iDecimal = 3 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.000").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.000").ToString
             ElseIf iDecimal = 4 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.000").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.000").ToString
             ElseIf iDecimal = 5 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.000").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.000").ToString
             ElseIf iDecimal = 6 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.000").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.000").ToString
             Else
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd = Strings.Format(lD3, "#,##0.000").ToString
+                sLen3 = Strings.Format(lD3, "#,##0.000").ToString
             End If
 
 
@@ -1133,56 +1133,56 @@ Partial Public Class Form1
                 End If
                 ' The separator-free strings apply the same rounding as the display strings above,
                 ' so both carry the same value.
-                strTmpBangou2 = Strings.Format(lD1, "###0").ToString
+                sVal1 = Strings.Format(lD1, "###0").ToString
             ElseIf iDecimal = 1 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 10 - CDec(0.0000001)) / 10
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 10 + CDec(0.0000001)) / 10
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.0").ToString
+                sVal1 = Strings.Format(lD1, "###0.0").ToString
             ElseIf iDecimal = 2 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 100 - CDec(0.0000001)) / 100
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 100 + CDec(0.0000001)) / 100
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.00").ToString
+                sVal1 = Strings.Format(lD1, "###0.00").ToString
             ElseIf iDecimal = 3 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.000").ToString
+                sVal1 = Strings.Format(lD1, "###0.000").ToString
             ElseIf iDecimal = 4 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.000").ToString
+                sVal1 = Strings.Format(lD1, "###0.000").ToString
             ElseIf iDecimal = 5 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.000").ToString
+                sVal1 = Strings.Format(lD1, "###0.000").ToString
             ElseIf iDecimal = 6 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.000").ToString
+                sVal1 = Strings.Format(lD1, "###0.000").ToString
             Else
                 If iRound = 2 Then 'RoundUP切上げ
                     lD1 = Math.Ceiling(lD1 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD1 = Math.Floor(lD1 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangou2 = Strings.Format(lD1, "###0.000").ToString
+                sVal1 = Strings.Format(lD1, "###0.000").ToString
             End If
 
             If iDecimal = 0 Then
@@ -1191,56 +1191,56 @@ Partial Public Class Form1
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 + CDec(0.0000001))
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0").ToString
+                sVal2 = Strings.Format(lD2, "###0").ToString
             ElseIf iDecimal = 1 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 10 - CDec(0.0000001)) / 10
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 10 + CDec(0.0000001)) / 10
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.0").ToString
+                sVal2 = Strings.Format(lD2, "###0.0").ToString
             ElseIf iDecimal = 2 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 100 - CDec(0.0000001)) / 100
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 100 + CDec(0.0000001)) / 100
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.00").ToString
+                sVal2 = Strings.Format(lD2, "###0.00").ToString
             ElseIf iDecimal = 3 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.000").ToString
+                sVal2 = Strings.Format(lD2, "###0.000").ToString
             ElseIf iDecimal = 4 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.000").ToString
+                sVal2 = Strings.Format(lD2, "###0.000").ToString
             ElseIf iDecimal = 5 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.000").ToString
+                sVal2 = Strings.Format(lD2, "###0.000").ToString
             ElseIf iDecimal = 6 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.000").ToString
+                sVal2 = Strings.Format(lD2, "###0.000").ToString
             Else
                 If iRound = 2 Then 'RoundUP切上げ
                     lD2 = Math.Ceiling(lD2 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD2 = Math.Floor(lD2 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouHead2 = Strings.Format(lD2, "###0.000").ToString
+                sVal2 = Strings.Format(lD2, "###0.000").ToString
             End If
             If iDecimal = 0 Then
                 If iRound = 2 Then 'RoundUP切上げ
@@ -1248,56 +1248,56 @@ Partial Public Class Form1
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 + CDec(0.0000001))
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0").ToString
+                sVal3 = Strings.Format(lD3, "###0").ToString
             ElseIf iDecimal = 1 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 10 - CDec(0.0000001)) / 10
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 10 + CDec(0.0000001)) / 10
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.0").ToString
+                sVal3 = Strings.Format(lD3, "###0.0").ToString
             ElseIf iDecimal = 2 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 100 - CDec(0.0000001)) / 100
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 100 + CDec(0.0000001)) / 100
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.00").ToString
+                sVal3 = Strings.Format(lD3, "###0.00").ToString
             ElseIf iDecimal = 3 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.000").ToString
+                sVal3 = Strings.Format(lD3, "###0.000").ToString
             ElseIf iDecimal = 4 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.000").ToString
+                sVal3 = Strings.Format(lD3, "###0.000").ToString
             ElseIf iDecimal = 5 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.000").ToString
+                sVal3 = Strings.Format(lD3, "###0.000").ToString
             ElseIf iDecimal = 6 Then
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.000").ToString
+                sVal3 = Strings.Format(lD3, "###0.000").ToString
             Else
                 If iRound = 2 Then 'RoundUP切上げ
                     lD3 = Math.Ceiling(lD3 * 1000 - CDec(0.0000001)) / 1000
                 ElseIf iRound = 3 Then ' RoundDOWN
                     lD3 = Math.Floor(lD3 * 1000 + CDec(0.0000001)) / 1000
                 End If
-                strTmpBangouAddd2 = Strings.Format(lD3, "###0.000").ToString
+                sVal3 = Strings.Format(lD3, "###0.000").ToString
             End If
 
 
@@ -1368,9 +1368,9 @@ Partial Public Class Form1
                 If bMinus = True Then
                     ' bMinus marks a deducted area. The formula gets '× -1', and the area below is
                     ' negated to match.
-                    sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 × -1 ＝"
+                    sTxtTmp = sLen1 & " × " & sLen2 & " / 2 × -1 ＝"
                 Else
-                    sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 ＝"
+                    sTxtTmp = sLen1 & " × " & sLen2 & " / 2 ＝"
                 End If
                 ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(0, 1).ptX / iScale + dXogise
                 ptY1 = returnPnt(1) + Hairetsu.stTable.CntnsPst(0, 1).ptY / iScale
@@ -1384,9 +1384,9 @@ Partial Public Class Form1
                     ' The area is recomputed from the displayed lengths rather than taken from
                     ' dArea, so the printed result follows the printed formula: 6.000 × 3.000 / 2
                     ' gives 9.000.
-                    dAreaCon = Val(strTmpBangou2) * Val(strTmpBangouHead2) / 2 * -1
+                    dAreaCon = Val(sVal1) * Val(sVal2) / 2 * -1
                 Else
-                    dAreaCon = Val(strTmpBangou2) * Val(strTmpBangouHead2) / 2
+                    dAreaCon = Val(sVal1) * Val(sVal2) / 2
                 End If
                 ' Areas show 0 to 6 decimals, and any other iDecimal is treated as six. The
                 ' tolerance applies after scaling, so 0.001 at six decimals amounts to 1e-9 of the
@@ -1496,9 +1496,9 @@ Partial Public Class Form1
             ElseIf ShpNum = SHAPE.SIKAKU Then
                 If bMinus = True Then
                     ' A rectangle's formula has no halving.
-                    sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " × -1 ＝"
+                    sTxtTmp = sLen1 & " × " & sLen2 & " × -1 ＝"
                 Else
-                    sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " ＝"
+                    sTxtTmp = sLen1 & " × " & sLen2 & " ＝"
                 End If
 
                 ptX1 = returnPnt(0) + Hairetsu.stTable.CntnsPst(0, 1).ptX / iScale + dXogise
@@ -1510,9 +1510,9 @@ Partial Public Class Form1
                 End If
                 If bMinus = True Then
                     ' The rectangle area comes from the displayed lengths: 4.000 × 3.000 = 12.000.
-                    dAreaCon = Val(strTmpBangou2) * Val(strTmpBangouHead2) * -1
+                    dAreaCon = Val(sVal1) * Val(sVal2) * -1
                 Else
-                    dAreaCon = Val(strTmpBangou2) * Val(strTmpBangouHead2)
+                    dAreaCon = Val(sVal1) * Val(sVal2)
                 End If
                 If iDecimal = 0 Then
                     If iRound = 2 Then 'RoundUP切上げ
@@ -1613,9 +1613,9 @@ Partial Public Class Form1
                     ' dAreaL is diagonal × first height / 2, and dAreaR uses the second height.
                     ' Both are formatted without separators, so that strA and strB can be read
                     ' back with Val.
-                    dAreaL = Val(strTmpBangou2) * Val(strTmpBangouHead2) / 2 * -1
+                    dAreaL = Val(sVal1) * Val(sVal2) / 2 * -1
                 Else
-                    dAreaL = Val(strTmpBangou2) * Val(strTmpBangouHead2) / 2
+                    dAreaL = Val(sVal1) * Val(sVal2) / 2
                 End If
                 If iDecimal = 0 Then
                     If iRound = 2 Then 'RoundUP切上げ
@@ -1680,9 +1680,9 @@ Partial Public Class Form1
                 ' must stay free of separators.
                 Hairetsu.strA = sTxtTmp
                 If bMinus = True Then
-                    dAreaR = Val(strTmpBangou2) * Val(strTmpBangouAddd2) / 2 * -1
+                    dAreaR = Val(sVal1) * Val(sVal3) / 2 * -1
                 Else
-                    dAreaR = Val(strTmpBangou2) * Val(strTmpBangouAddd2) / 2
+                    dAreaR = Val(sVal1) * Val(sVal3) / 2
                 End If
                 If iDecimal = 0 Then
                     If iRound = 2 Then 'RoundUP切上げ
@@ -1748,9 +1748,9 @@ Partial Public Class Form1
                 If CngDrwFlg = 1 Then
 
                     If bMinus = True Then
-                        sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 × -1 ＝"
+                        sTxtTmp = sLen1 & " × " & sLen2 & " / 2 × -1 ＝"
                     Else
-                        sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 ＝"
+                        sTxtTmp = sLen1 & " × " & sLen2 & " / 2 ＝"
                     End If
                 ElseIf CngDrwFlg = 2 Then
                     ' In the same-side case the smaller triangle is the one subtracted, so its
@@ -1759,15 +1759,15 @@ Partial Public Class Form1
                     ' goes on the first triangle.
                     If Math.Abs(Val(Hairetsu.strA)) - Math.Abs(Val(Hairetsu.strB)) > 0 Then
                         If bMinus = True Then
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 × -1 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen2 & " / 2 × -1 ＝"
                         Else
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen2 & " / 2 ＝"
                         End If
                     Else
                         If bMinus = True Then
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 × -1 × -1 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen2 & " / 2 × -1 × -1 ＝"
                         Else
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouHead & " / 2 × -1 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen2 & " / 2 × -1 ＝"
 
                         End If
                     End If
@@ -1785,22 +1785,22 @@ Partial Public Class Form1
                 If CngDrwFlg = 1 Then
 
                     If bMinus = True Then
-                        sTxtTmp = strTmpBangou & " × " & strTmpBangouAddd & " / 2 × -1 ＝"
+                        sTxtTmp = sLen1 & " × " & sLen3 & " / 2 × -1 ＝"
                     Else
-                        sTxtTmp = strTmpBangou & " × " & strTmpBangouAddd & " / 2 ＝"
+                        sTxtTmp = sLen1 & " × " & sLen3 & " / 2 ＝"
                     End If
                 ElseIf CngDrwFlg = 2 Then
                     If Math.Abs(Val(Hairetsu.strA)) - Math.Abs(Val(Hairetsu.strB)) > 0 Then
                         If bMinus = True Then
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouAddd & " / 2 × -1 × -1 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen3 & " / 2 × -1 × -1 ＝"
                         Else
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouAddd & " / 2 × -1 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen3 & " / 2 × -1 ＝"
                         End If
                     Else
                         If bMinus = True Then
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouAddd & " / 2 × -1 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen3 & " / 2 × -1 ＝"
                         Else
-                            sTxtTmp = strTmpBangou & " × " & strTmpBangouAddd & " / 2 ＝"
+                            sTxtTmp = sLen1 & " × " & sLen3 & " / 2 ＝"
 
                         End If
                     End If
