@@ -15,7 +15,7 @@ Partial Public Class Form1
         Dim i As Integer
         Dim sTxtTmp As String
         Dim j As Integer
-        Dim dPlaceJ As Double
+        Dim dJhousu As Double
         Dim dX As Double
         Dim dY As Double
         Dim ptX1 As Double
@@ -2502,63 +2502,63 @@ Partial Public Class Form1
                 If UBound(Hairetsu.iLine) >= 2 Then
                     ' The tatami count is the area divided by 1.65: 33 ㎡ gives 20, shown as
                     ' '(20帖)' with iDecimal 0. Like the label point, it needs three or more lines.
-                    dPlaceJ = Val(RuikeiSqr) / 1.65
+                    dJhousu = Val(RuikeiSqr) / 1.65
                     If iDecimal = 0 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ - CDec(0.0000001))
+                            dJhousu = Math.Ceiling(dJhousu - CDec(0.0000001))
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ + CDec(0.0000001))
+                            dJhousu = Math.Floor(dJhousu + CDec(0.0000001))
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0").ToString
                     ElseIf iDecimal = 1 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 10 - CDec(0.0000001)) / 10
+                            dJhousu = Math.Ceiling(dJhousu * 10 - CDec(0.0000001)) / 10
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 10 + CDec(0.0000001)) / 10
+                            dJhousu = Math.Floor(dJhousu * 10 + CDec(0.0000001)) / 10
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.0").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.0").ToString
                     ElseIf iDecimal = 2 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 100 - CDec(0.0000001)) / 100
+                            dJhousu = Math.Ceiling(dJhousu * 100 - CDec(0.0000001)) / 100
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 100 + CDec(0.0000001)) / 100
+                            dJhousu = Math.Floor(dJhousu * 100 + CDec(0.0000001)) / 100
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.00").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.00").ToString
                     ElseIf iDecimal = 3 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 1000 - CDec(0.0000001)) / 1000
+                            dJhousu = Math.Ceiling(dJhousu * 1000 - CDec(0.0000001)) / 1000
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 1000 + CDec(0.0000001)) / 1000
+                            dJhousu = Math.Floor(dJhousu * 1000 + CDec(0.0000001)) / 1000
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.000").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.000").ToString
                     ElseIf iDecimal = 4 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 10000 - CDec(0.000001)) / 10000
+                            dJhousu = Math.Ceiling(dJhousu * 10000 - CDec(0.000001)) / 10000
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 10000 + CDec(0.000001)) / 10000
+                            dJhousu = Math.Floor(dJhousu * 10000 + CDec(0.000001)) / 10000
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.0000").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.0000").ToString
                     ElseIf iDecimal = 5 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 100000 - CDec(0.00001)) / 100000
+                            dJhousu = Math.Ceiling(dJhousu * 100000 - CDec(0.00001)) / 100000
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 100000 + CDec(0.00001)) / 100000
+                            dJhousu = Math.Floor(dJhousu * 100000 + CDec(0.00001)) / 100000
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.00000").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.00000").ToString
                     ElseIf iDecimal = 6 Then
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 1000000 - CDec(0.0001)) / 1000000
+                            dJhousu = Math.Ceiling(dJhousu * 1000000 - CDec(0.0001)) / 1000000
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 1000000 + CDec(0.0001)) / 1000000
+                            dJhousu = Math.Floor(dJhousu * 1000000 + CDec(0.0001)) / 1000000
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.000000").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.000000").ToString
                     Else
                         If iRound = 2 Then 'RoundUP切上げ
-                            dPlaceJ = Math.Ceiling(dPlaceJ * 1000000 - CDec(0.0001)) / 1000000
+                            dJhousu = Math.Ceiling(dJhousu * 1000000 - CDec(0.0001)) / 1000000
                         ElseIf iRound = 3 Then ' RoundDOWN
-                            dPlaceJ = Math.Floor(dPlaceJ * 1000000 + CDec(0.0001)) / 1000000
+                            dJhousu = Math.Floor(dJhousu * 1000000 + CDec(0.0001)) / 1000000
                         End If
-                        sTxtTmp = Strings.Format(dPlaceJ, "#,##0.000000").ToString
+                        sTxtTmp = Strings.Format(dJhousu, "#,##0.000000").ToString
                     End If
 
                     sTxtTmp = "(" & sTxtTmp & "帖)"
