@@ -25,13 +25,9 @@ Partial Public Class Form1
         Dim sPntxX As Double = 0    '座標値合計
         Dim sPntfY As Double = 0    '座標値合計
 
-        Dim sKei(9) As String       '計算式(w)
-        Dim sKei_h(9) As String     '計算式(h)
-        Dim sIrime(9) As Integer    '記号
-        Dim sMoji(15) As Double     '文字
         Dim d As Double
 
-        Dim AcadApp As AutoCAD.AcadApplication, acadDoc(0) As Object, ModelSpace(0) As Object
+        Dim AcadApp As AutoCAD.AcadApplication
 
         Dim hs As Double
         Dim vs As Double
