@@ -22,8 +22,8 @@ Partial Public Class Form1
         Dim u As Double, v As Double, w As Double, x As Double
         Dim y As Double, z As Double, aj As Double, ak As Double, al As Double, am As Double
         ' Coordinate sums for the mean label point of five or more segments; both start at 0.
-        Dim sPntxX As Double = 0    '座標値合計
-        Dim sPntfY As Double = 0    '座標値合計
+        Dim sPntX As Double = 0    '座標値合計
+        Dim sPntY As Double = 0    '座標値合計
 
         Dim d As Double
 
@@ -197,13 +197,13 @@ Partial Public Class Form1
                         m = Hairetsu.iLine(c).stPoint.ptX
                         n = Hairetsu.iLine(c).stPoint.ptY
 
-                        sPntxX += m
-                        sPntfY += n
+                        sPntX += m
+                        sPntY += n
 
                     Next
 
-                    pnt_hai(0) = sPntxX / (UBound(Hairetsu.iLine) + 1) '配置点[0]
-                    pnt_hai(1) = sPntfY / (UBound(Hairetsu.iLine) + 1)
+                    pnt_hai(0) = sPntX / (UBound(Hairetsu.iLine) + 1) '配置点[0]
+                    pnt_hai(1) = sPntY / (UBound(Hairetsu.iLine) + 1)
 
                 End If
 
