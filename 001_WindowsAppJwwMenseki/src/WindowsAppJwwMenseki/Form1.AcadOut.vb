@@ -44,8 +44,8 @@ Partial Public Class Form1
         Dim pntEnd(2) As Double     '終点
 
         Dim ang As Double       '角度
-        Dim ang_tasuki As Double
-        Dim ang_x As Double
+        Dim unitX As Double
+        Dim unitY As Double
         Dim vecX As Double
         Dim vecY As Double
         Dim pi As Double
@@ -330,8 +330,8 @@ Partial Public Class Form1
                     r = (n + p) / 2
 
 
-                    ang_tasuki = MyCal.AxisToUnitC(m, n, o, p).amtX
-                    ang_x = MyCal.AxisToUnitC(m, n, o, p).amtY
+                    unitX = MyCal.AxisToUnitC(m, n, o, p).amtX
+                    unitY = MyCal.AxisToUnitC(m, n, o, p).amtY
 
 
                     vecX = MyCal.NormalVectorLC(MyCal.AxisToUnitC(m, n, o, p)).amtX
@@ -347,20 +347,20 @@ Partial Public Class Form1
                         vs = vs * (-1)
 
                         '文字原点座標を求める
-                        q = q + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        r = r + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        q = q + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        r = r + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     ElseIf hs > 0.0 And vs < 0.0 Then
                         If Math.Abs(vs / hs) > 1.0 Then
                             hs = hs * (-1)
                             vs = vs * (-1)
 
                             '文字原点座標を求める
-                            q = q + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                            r = r + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                            q = q + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                            r = r + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                         Else
 
-                            q = q + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                            r = r + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                            q = q + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                            r = r + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                         End If
 
                     ElseIf hs < 0.0 And vs >= 0.0 Then
@@ -369,16 +369,16 @@ Partial Public Class Form1
                             vs = vs * (-1)
 
                             '文字原点座標を求める
-                            q = q + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                            r = r + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                            q = q + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                            r = r + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                         Else
-                            q = q + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                            r = r + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                            q = q + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                            r = r + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                         End If
 
                     Else
-                        q = q + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        r = r + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        q = q + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        r = r + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                     '文字の反転
@@ -565,8 +565,8 @@ Partial Public Class Form1
                     u = (vpX0 + vpX1) / 2  '座標（左）
                     v = (vpY0 + vpY1) / 2
 
-                    ang_tasuki = MyCal.AxisToUnitC(vpX0, vpY0, vpX1, vpY1).amtX
-                    ang_x = MyCal.AxisToUnitC(vpX0, vpY0, vpX1, vpY1).amtY
+                    unitX = MyCal.AxisToUnitC(vpX0, vpY0, vpX1, vpY1).amtX
+                    unitY = MyCal.AxisToUnitC(vpX0, vpY0, vpX1, vpY1).amtY
 
                     vecX = MyCal.NormalVectorLC(MyCal.AxisToUnitC(vpX0, vpY0, vpX1, vpY1)).amtX
                     vecY = MyCal.NormalVectorLC(MyCal.AxisToUnitC(vpX0, vpY0, vpX1, vpY1)).amtY
@@ -575,20 +575,20 @@ Partial Public Class Form1
                         vs = vs * (-1)
 
                         '文字原点座標を求める
-                        u = u + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        v = v + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        u = u + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        v = v + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     ElseIf hs > 0.0 And vs < 0.0 Then
                         If Math.Abs(vs / hs) > 1.0 Then
                             hs = hs * (-1)
                             vs = vs * (-1)
 
                             '文字原点座標を求める
-                            u = u + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                            v = v + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                            u = u + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                            v = v + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                         Else
 
-                            u = u + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                            v = v + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                            u = u + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                            v = v + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                         End If
 
                     ElseIf hs < 0.0 And vs >= 0.0 Then
@@ -597,16 +597,16 @@ Partial Public Class Form1
                             vs = vs * (-1)
 
                             '文字原点座標を求める
-                            u = u + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                            v = v + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                            u = u + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                            v = v + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                         Else
-                            u = u + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                            v = v + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                            u = u + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                            v = v + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                         End If
 
                     Else
-                        u = u + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        v = v + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        u = u + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        v = v + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                     '文字の反転
@@ -864,8 +864,8 @@ Partial Public Class Form1
                 y = (q + m) / 2       '座標（左）
                 z = (r + n) / 2
 
-                ang_tasuki = MyCal.AxisToUnitC(m, n, q, r).amtX
-                ang_x = MyCal.AxisToUnitC(m, n, q, r).amtY
+                unitX = MyCal.AxisToUnitC(m, n, q, r).amtX
+                unitY = MyCal.AxisToUnitC(m, n, q, r).amtY
 
                 vecX = MyCal.NormalVectorLC(MyCal.AxisToUnitC(m, n, q, r)).amtX
                 vecY = MyCal.NormalVectorLC(MyCal.AxisToUnitC(m, n, q, r)).amtY
@@ -875,8 +875,8 @@ Partial Public Class Form1
                     vs = vs * (-1)
 
                     '文字原点座標を求める
-                    y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                    z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                    y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                    z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                 ElseIf hs > 0.0 And vs < 0.0 Then
                     If Math.Abs(vs / hs) > 1.0 Then
                         hs = hs * (-1)
@@ -884,11 +884,11 @@ Partial Public Class Form1
 
                         '文字原点座標を求める
 
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     Else
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                 ElseIf hs < 0.0 And vs >= 0.0 Then
@@ -897,17 +897,17 @@ Partial Public Class Form1
                         vs = vs * (-1)
 
                         '文字原点座標を求める
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     Else
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                 Else
 
-                    y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                    z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                    y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                    z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
 
                 End If
 
@@ -1020,8 +1020,8 @@ Partial Public Class Form1
                 y = (s + o) / 2       '座標（左）
                 z = (t + p) / 2
 
-                ang_tasuki = MyCal.AxisToUnitC(o, p, s, t).amtX
-                ang_x = MyCal.AxisToUnitC(o, p, s, t).amtY
+                unitX = MyCal.AxisToUnitC(o, p, s, t).amtX
+                unitY = MyCal.AxisToUnitC(o, p, s, t).amtY
 
                 vecX = MyCal.NormalVectorLC(MyCal.AxisToUnitC(o, p, s, t)).amtX
                 vecY = MyCal.NormalVectorLC(MyCal.AxisToUnitC(o, p, s, t)).amtY
@@ -1030,8 +1030,8 @@ Partial Public Class Form1
                     vs = vs * (-1)
 
                     '文字原点座標を求める
-                    y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                    z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                    y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                    z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                 ElseIf hs > 0.0 And vs < 0.0 Then
                     If Math.Abs(vs / hs) > 1.0 Then
                         hs = hs * (-1)
@@ -1039,11 +1039,11 @@ Partial Public Class Form1
 
                         '文字原点座標を求める
 
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     Else
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                 ElseIf hs < 0.0 And vs >= 0.0 Then
@@ -1052,17 +1052,17 @@ Partial Public Class Form1
                         vs = vs * (-1)
 
                         '文字原点座標を求める
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     Else
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                 Else
 
-                    y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                    z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                    y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                    z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
 
                 End If
 
@@ -1172,8 +1172,8 @@ Partial Public Class Form1
                 y = (w + u) / 2       '座標（左）
                 z = (x + v) / 2
 
-                ang_tasuki = MyCal.AxisToUnitC(u, v, w, x).amtX
-                ang_x = MyCal.AxisToUnitC(u, v, w, x).amtY
+                unitX = MyCal.AxisToUnitC(u, v, w, x).amtX
+                unitY = MyCal.AxisToUnitC(u, v, w, x).amtY
 
                 vecX = MyCal.NormalVectorLC(MyCal.AxisToUnitC(u, v, w, x)).amtX
                 vecY = MyCal.NormalVectorLC(MyCal.AxisToUnitC(u, v, w, x)).amtY
@@ -1183,19 +1183,19 @@ Partial Public Class Form1
                     vs = vs * (-1)
 
                     '文字原点座標を求める
-                    y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                    z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                    y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                    z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                 ElseIf hs > 0.0 And vs < 0.0 Then
                     If Math.Abs(vs / hs) > 1.0 Then
                         hs = hs * (-1)
                         vs = vs * (-1)
 
                         '文字原点座標を求める
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     Else
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                 ElseIf hs < 0.0 And vs >= 0.0 Then
@@ -1204,17 +1204,17 @@ Partial Public Class Form1
                         vs = vs * (-1)
 
                         '文字原点座標を求める
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 - (vecY * sTextH * 0.2)
                     Else
-                        y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                        z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                        y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                        z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
                     End If
 
                 Else
 
-                    y = y + (ang_tasuki * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
-                    z = z + (ang_x * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
+                    y = y + (unitX * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecX * sTextH * 0.2)
+                    z = z + (unitY * (Len(d.ToString) * siTxtTypeW / iScale) / 2) / 2 * (-1) + (vecY * sTextH * 0.2)
 
                 End If
 
