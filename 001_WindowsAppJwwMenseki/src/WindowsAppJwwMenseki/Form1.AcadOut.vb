@@ -276,7 +276,7 @@ Partial Public Class Form1
 
                 For c = 0 To UBound(Hairetsu.iLine)
                     ' ShpNum 1 labels only segments 0 and 1, the two sides its formula multiplies.
-                    If Hairetsu.ShpNum = 1 Then
+                    If Hairetsu.ShpNum = SHAPE.SIKAKU Then
                         If c = 2 Then
                             '3角目以降
                             Exit For
@@ -445,7 +445,7 @@ Partial Public Class Form1
 
             '寸法線を記入する
 
-            If ShpNum = 0 Then
+            If ShpNum = SHAPE.SANKAKU Then
 
                 '計算式等を記入する
 
@@ -662,7 +662,7 @@ Partial Public Class Form1
                 End If
 
 
-            ElseIf ShpNum = 2 Then  '三角形以上の多角形の場合
+            ElseIf ShpNum = SHAPE.DAIKEI Then  '三角形以上の多角形の場合
 
                 ' Vertices: v0 = (m,n), v1 = (o,p), v2 = (q,r) and v3 = (u,v). The split runs
                 ' along the diagonal v0–v2, with (s,t) and (w,x) as the feet of the heights from
@@ -1307,7 +1307,7 @@ Partial Public Class Form1
 
             End If
 
-            If ShpNum = 2 Then
+            If ShpNum = SHAPE.DAIKEI Then
 
                 '室名称を記入する
 
@@ -1543,7 +1543,7 @@ Partial Public Class Form1
                 For c = 0 To UBound(stTable.Columns)
                     ' Column 1 is left out unless the row is numbered (bRuikei or ShpNum 2). The
                     ' 番号 heading below uses the same condition.
-                    If bRuikei = False And c = 1 And ShpNum <> 2 Then
+                    If bRuikei = False And c = 1 And ShpNum <> SHAPE.DAIKEI Then
                         Continue For
                     End If
                     m = returnPnt(0) + (stTable.Columns(c).stPoint.ptX / iScale) + aj
@@ -1587,7 +1587,7 @@ Partial Public Class Form1
 
                 ' Headings are written only when iReadNum is -1.
                 If iReadNum = -1 Then  '特定メーカーの場合2017/02/09
-                    If bRuikei = False And ShpNum <> 2 Then
+                    If bRuikei = False And ShpNum <> SHAPE.DAIKEI Then
 
                     Else
                         strY = "番号"
@@ -1652,13 +1652,13 @@ Partial Public Class Form1
                 ' With ceiling or floor, the raw lengths are carried on in metres. In the default
                 ' mode they are first rounded to whole units, half to even: 3640.5 → 3640 → 3.64.
                 ' For ShpNum outside 0 to 2, ak, al and am stay 0.
-                If ShpNum = 0 Then
+                If ShpNum = SHAPE.SANKAKU Then
                     ak = dLen1 / 1000
                     al = dLen2 / 1000
-                ElseIf ShpNum = 1 Then '三角なのになぜ四角にしているんだっけ２０１３/01/18 修正
+                ElseIf ShpNum = SHAPE.SIKAKU Then '三角なのになぜ四角にしているんだっけ２０１３/01/18 修正
                     ak = dLen1 / 1000
                     al = dLen2 / 1000
-                ElseIf ShpNum = 2 Then
+                ElseIf ShpNum = SHAPE.DAIKEI Then
                     ak = dLen1 / 1000
                     al = dLen2 / 1000
                     am = dLen3 / 1000
@@ -1666,15 +1666,15 @@ Partial Public Class Form1
 
             Else
 
-                If ShpNum = 0 Then
+                If ShpNum = SHAPE.SANKAKU Then
                     ' Rounding half to even happens before the division, so 2730.5 becomes 2730
                     ' and then 2.73.
                     ak = System.Math.Round(dLen1) / 1000
                     al = System.Math.Round(dLen2) / 1000
-                ElseIf ShpNum = 1 Then '三角なのになぜ四角にしているんだっけ２０１３/01/18 修正
+                ElseIf ShpNum = SHAPE.SIKAKU Then '三角なのになぜ四角にしているんだっけ２０１３/01/18 修正
                     ak = System.Math.Round(dLen1) / 1000
                     al = System.Math.Round(dLen2) / 1000
-                ElseIf ShpNum = 2 Then
+                ElseIf ShpNum = SHAPE.DAIKEI Then
                     ak = System.Math.Round(dLen1) / 1000
                     al = System.Math.Round(dLen2) / 1000
                     am = System.Math.Round(dLen3) / 1000
@@ -2342,7 +2342,7 @@ Partial Public Class Form1
             ' in the drawing, so each row and its shape carry matching numbers.
             If Hairetsu.bKyuHyou = True Then
 
-                If ShpNum = 2 Then
+                If ShpNum = SHAPE.DAIKEI Then
 
                     strY = FrstNum + TtlNum
 
@@ -2446,7 +2446,7 @@ Partial Public Class Form1
             End If
 
 
-            If ShpNum = 0 Then
+            If ShpNum = SHAPE.SANKAKU Then
 
                 ' bMinus appends × -1 to the printed formula and negates the area below, so the
                 ' row carries a negative area.
@@ -2666,7 +2666,7 @@ Partial Public Class Form1
 
                 End If
 
-            ElseIf ShpNum = 1 Then
+            ElseIf ShpNum = SHAPE.SIKAKU Then
 
                 ' For a rectangle, the area is simply the two printed sides multiplied, with the
                 ' same × -1 rule for bMinus.
@@ -2870,7 +2870,7 @@ Partial Public Class Form1
                 End If
 
 
-            ElseIf ShpNum = 2 Then
+            ElseIf ShpNum = SHAPE.DAIKEI Then
 
                 If Hairetsu.bMinus = True Then
                     ' Both triangles share the diagonal sVal1: A uses the height from v1 and B the
@@ -4667,14 +4667,14 @@ Partial Public Class Form1
         If iReadNum = -1 Then  '特定メーカーの場合2017/02/09
 
             If bSitsu = True Then
-                If ShpNum = 2 Then
+                If ShpNum = SHAPE.DAIKEI Then
                     returnPnt(1) = returnPnt(1) - stTable.Pitch * 5
                 Else
                     returnPnt(1) = returnPnt(1) - stTable.Pitch * 3
                 End If
             Else
 
-                If ShpNum = 2 Then
+                If ShpNum = SHAPE.DAIKEI Then
                     returnPnt(1) = returnPnt(1) - stTable.Pitch * 4
                 Else
                     returnPnt(1) = returnPnt(1) - stTable.Pitch * 2
@@ -4683,7 +4683,7 @@ Partial Public Class Form1
 
             End If
         Else    '他メーカーの場合
-            If ShpNum = 2 Then
+            If ShpNum = SHAPE.DAIKEI Then
                 returnPnt(1) = returnPnt(1) - stTable.Pitch * 3
 
             Else
