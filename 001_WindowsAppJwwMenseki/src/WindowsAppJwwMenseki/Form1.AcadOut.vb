@@ -2368,7 +2368,7 @@ Partial Public Class Form1
 
                     ' The circle is centered on the number the same way as the markers in the
                     ' drawing, with radius 0.6 × siTxtTypeH / iScale.
-                    pntCircle(0) = m + (strY.ToString.Length * siTxtTypeW / iScale / 4)
+                    pntCircle(0) = m + (strY.Length * siTxtTypeW / iScale / 4)
                     pntCircle(1) = n + sTextH / iScale / 2
 
                     pntCircle(2) = 0
@@ -2399,7 +2399,7 @@ Partial Public Class Form1
                         .ModelSpace.AddText(strText, pntPoint, sTextH).Rotate(pntPoint, ang)
                     End With
 
-                    pntCircle(0) = m + (strY.ToString.Length * siTxtTypeW / iScale / 4)
+                    pntCircle(0) = m + (strY.Length * siTxtTypeW / iScale / 4)
                     pntCircle(1) = n + sTextH / iScale / 2
 
                     pntCircle(2) = 0
@@ -2431,7 +2431,7 @@ Partial Public Class Form1
                         .ModelSpace.AddText(strText, pntPoint, sTextH).Rotate(pntPoint, ang)
                     End With
 
-                    pntCircle(0) = m + (strY.ToString.Length * siTxtTypeW / iScale / 4)
+                    pntCircle(0) = m + (strY.Length * siTxtTypeW / iScale / 4)
                     pntCircle(1) = n + sTextH / iScale / 2
 
                     pntCircle(2) = 0
@@ -3577,18 +3577,17 @@ Partial Public Class Form1
                     If bKyuHyou = True Then
 
 
-                        ' This negates the smaller triangle's area to match its formula;
-                        ' -((1).ToString) turns the string "1" into -1 by implicit conversion.
+                        ' This negates the smaller triangle's area to match its formula.
                         ' Example: A 7.5 and B 5 make B -5, so the row total is 2.5. The negation
                         ' runs only with bKyuHyou; without it, the total below adds both areas as
                         ' they stand.
                         If Math.Abs(Val(strA)) - Math.Abs(Val(strB)) > 0 Then
 
                             '三角形による違い
-                            strB = Val(strB) * -((1).ToString)
+                            strB = Val(strB) * -1
                         Else
 
-                            strA = Val(strA) * -((1).ToString)
+                            strA = Val(strA) * -1
 
                         End If
 
@@ -3621,7 +3620,7 @@ Partial Public Class Form1
                             End If
                         End If
 
-                        m = returnPnt(0) + (stTable.CntnsPst(0, 2).ptX / iScale) + aj + aj + ((6 - jj) * siTxtTypeW / iScale / 2)
+                        m = returnPnt(0) + (stTable.CntnsPst(0, 2).ptX / iScale) + aj + ((6 - jj) * siTxtTypeW / iScale / 2)
                         n = returnPnt(1) + (stTable.CntnsPst(0, 2).ptY / iScale)
 
                         ang = 0
