@@ -399,7 +399,6 @@ Partial Public Class Form1
                     Else
 
                         '象限判定
-                        ang = Math.Atan(vs / hs)
                         ' Atan only returns -90° to 90°, so π is added when hs is negative to
                         ' reach the 2nd and 3rd quadrants. The axis cases above keep a zero hs out
                         ' of the division.
@@ -627,7 +626,6 @@ Partial Public Class Form1
                     Else
 
                         '象限判定
-                        ang = Math.Atan(vs / hs)
                         If vs < 0 And hs > 0 Then
                             '第4象限
                             ang = Math.Atan(vs / hs)
@@ -934,7 +932,6 @@ Partial Public Class Form1
                 Else
 
                     '象限判定
-                    ang = Math.Atan(vs / hs)
                     If vs < 0 And hs > 0 Then
                         '第4象限
                         ang = Math.Atan(vs / hs)
@@ -1089,7 +1086,6 @@ Partial Public Class Form1
                 Else
 
                     '象限判定
-                    ang = Math.Atan(vs / hs)
                     If vs < 0 And hs > 0 Then
                         '第4象限
                         ang = Math.Atan(vs / hs)
@@ -1241,7 +1237,6 @@ Partial Public Class Form1
                 Else
 
                     '象限判定
-                    ang = Math.Atan(vs / hs)
                     If vs < 0 And hs > 0 Then
                         '第4象限
                         ang = Math.Atan(vs / hs)
