@@ -73,7 +73,7 @@ Partial Public Class Form1
         Dim strText As String
 
         ' Holds the linetype current on entry; every HIDDEN switch below restores it.
-        Dim strBefor As Object
+        Dim ltBefore As Object
 
 
         ' Atan(1) is π/4 ≈ 0.785398, so this gives π ≈ 3.14159.
@@ -88,7 +88,7 @@ Partial Public Class Form1
 
             With AcadApp
                 'ハイドン線対策
-                strBefor = .ActiveDocument.ActiveLinetype
+                ltBefore = .ActiveDocument.ActiveLinetype
                 ' The HIDDEN linetype is made current once here to find out whether it is loaded;
                 ' on failure it is loaded from acad.lin, and the previous linetype is restored
                 ' afterwards. The height and diagonal lines below look HIDDEN up outside this
@@ -105,7 +105,7 @@ Partial Public Class Form1
                 On Error GoTo 0
 
                 ' Restoring here means only the explicit switches below draw in HIDDEN.
-                .ActiveDocument.ActiveLinetype = strBefor
+                .ActiveDocument.ActiveLinetype = ltBefore
 
                 '求積表の場合
 
@@ -536,7 +536,7 @@ Partial Public Class Form1
                     With AcadApp
 
                         ' The entry linetype must come back before any further entity is added.
-                        .ActiveDocument.ActiveLinetype = strBefor
+                        .ActiveDocument.ActiveLinetype = ltBefore
 
                     End With
 
@@ -811,7 +811,7 @@ Partial Public Class Form1
                 ' extensions.
                 With AcadApp
                     '元に戻す
-                    .ActiveDocument.ActiveLinetype = strBefor
+                    .ActiveDocument.ActiveLinetype = ltBefore
                 End With
 
 
