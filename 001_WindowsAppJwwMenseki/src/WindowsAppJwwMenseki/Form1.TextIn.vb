@@ -7,7 +7,7 @@ Partial Public Class Form1
     Dim iLinePre() As Hairetsu.Line
     Dim frstPnt(1) As Double
     Dim dub(4) As Double
-    Dim AddOfset As Integer
+    Dim AddOffset As Integer
     ''' <summary>
     ''' Builds Hairetsu.iLine from the clicked outline, then sets area, the first three side
     ''' lengths, the shape number, the layer scale and the text sizes. With ACADflg set, iLinePre
@@ -46,9 +46,9 @@ Partial Public Class Form1
                         frstPnt(0) = dub(1)
                         frstPnt(1) = dub(2)
                     Else
-                        AddOfset = CInt(Val(Hairetsu.sArrayD3(3)))
+                        AddOffset = CInt(Val(Hairetsu.sArrayD3(3)))
                         Hairetsu.returnPnt(0) = dub(1) - Val(Hairetsu.sArrayD3(1))
-                        Hairetsu.returnPnt(1) = dub(2) - Val(Hairetsu.sArrayD3(2)) - AddOfset
+                        Hairetsu.returnPnt(1) = dub(2) - Val(Hairetsu.sArrayD3(2)) - AddOffset
                     End If
                 End If
             Next

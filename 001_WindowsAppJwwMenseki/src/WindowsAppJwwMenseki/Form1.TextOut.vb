@@ -2691,26 +2691,26 @@ Partial Public Class Form1
         If iReadNum = -1 Then
             If bSitsu = True Then
                 If ShpNum = SHAPE.DAIKEI Then
-                    ' sArrayD3(3) is AddOfset plus one Pitch per table row this entry uses. The
+                    ' sArrayD3(3) is AddOffset plus one Pitch per table row this entry uses. The
                     ' heading entry counts 3, or 5 for ShpNum 2, with a name heading, and 2 or 4
                     ' without one. Later entries count 1, or 3 for an irregular quadrilateral's
                     ' two triangle rows plus subtotal.
-                    Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 5 / iScale
+                    Hairetsu.sArrayD3(3) = AddOffset + Hairetsu.stTable.Pitch * 5 / iScale
                 Else
-                    Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 3 / iScale
+                    Hairetsu.sArrayD3(3) = AddOffset + Hairetsu.stTable.Pitch * 3 / iScale
                 End If
             Else
                 If ShpNum = SHAPE.DAIKEI Then
-                    Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 4 / iScale
+                    Hairetsu.sArrayD3(3) = AddOffset + Hairetsu.stTable.Pitch * 4 / iScale
                 Else
-                    Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 2 / iScale
+                    Hairetsu.sArrayD3(3) = AddOffset + Hairetsu.stTable.Pitch * 2 / iScale
                 End If
             End If
         Else
             If ShpNum = SHAPE.DAIKEI Then
-                Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch * 3 / iScale
+                Hairetsu.sArrayD3(3) = AddOffset + Hairetsu.stTable.Pitch * 3 / iScale
             Else
-                Hairetsu.sArrayD3(3) = AddOfset + Hairetsu.stTable.Pitch / iScale
+                Hairetsu.sArrayD3(3) = AddOffset + Hairetsu.stTable.Pitch / iScale
             End If
         End If
 
